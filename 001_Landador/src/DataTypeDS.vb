@@ -1,0 +1,6 @@
+Partial Class DataTypeDS
+    Partial Public Class DataTypeDataTable
+
+    End Class
+
+End Class

@@ -1,0 +1,57 @@
+Partial Class frmClientOPC
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents msStrumenti As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msStrumentiOpzioniLogger As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msStrumentiSep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents msStrumentiItaliano As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msStrumentiInglese As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msAiuto As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msAiutoGuida As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msAiutoSep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents msAiutoAbout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msModificaAddSubscription As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents msSessioneFerma As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTV As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmsTVSyncRead As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVAsyncRead As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVRefresh As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsOPCBrowse As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmsOPCBrowseTutte As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsOPCBrowseTuttoIlRamo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsOPCBrowseRefresh As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsNetBrowse As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmsNetBrowseRefresh As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsEventiAE As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmsEventiAECancella As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsCondAE As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmsCondAERefresh As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsOPCBrowseSep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmsEventiAECancellaTutti As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsCondAEAck As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ts As System.Windows.Forms.ToolStrip
+    Friend WithEvents tsNuovo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsApri As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsSalva As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsSep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsAvvia As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsAvvia2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsConnetti As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsConnetti2 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsSep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsElimina As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsProperty As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsSep3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents tsFerma As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tsEsci As System.Windows.Forms.ToolStripButton
+    Friend WithEvents pnlSX2 As System.Windows.Forms.Panel
+    Friend WithEvents cmsTVSep1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmsTVAvvia As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVAvvia2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVConnetti As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVConnetti2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVFerma As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVSep2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cmsTVElimina As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmsTVProperty As System.Windows.Forms.ToolStripMenuItem
+End Class
