@@ -21,8 +21,20 @@ Namespace OPC
         Friend Shared Sub VariantInit(ByVal addrofvariant As IntPtr)
         End Sub
 
-        <System.Runtime.InteropServices.DllImport("oleaut32.dll")> _
+        <System.Runtime.InteropServices.DllImport("oleaut32.dll", EntryPoint:="VariantClear")> _
+        Private Shared Function nativeVariantClear(ByVal addrofvariant As IntPtr) As Integer
+        End Function
+
+        ''' <summary>
+        ''' VariantClear of oleaut32; where that library is missing (Mono on Linux) nothing is
+        ''' released and 0 is returned.
+        ''' </summary>
         Friend Shared Function VariantClear(ByVal addrofvariant As IntPtr) As Integer
+            Try
+                Return nativeVariantClear(addrofvariant)
+            Catch ex As DllNotFoundException
+                Return 0
+            End Try
         End Function
 
 #Region " GetServerHandle "

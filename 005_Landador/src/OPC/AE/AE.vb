@@ -73,12 +73,12 @@ Namespace OPC.AE
             End Get
         End Property
         ''' <summary>
-        ''' The key is the source alone and the name argument is ignored. ConditionCollection uses
-        ''' this key, so a second condition with the same source cannot be added: KeyedCollection
-        ''' rejects a duplicate key with an ArgumentException.
+        ''' The key ConditionCollection uses: source and condition name, so one source can carry
+        ''' several conditions. For example, "Plant.Pump3" and "HighLevel" give
+        ''' "Plant.Pump3.HighLevel".
         ''' </summary>
         Public Shared Function GetUniqueName(ByVal source As String, ByVal name As String) As String
-            Return source
+            Return source & "." & name
         End Function
         Public Property Name() As String
             Get
@@ -1267,7 +1267,7 @@ Namespace OPC.AE
             Loop
             ' Releases the enumerator's runtime callable wrapper now instead of waiting for
             ' garbage collection.
-            Marshal.ReleaseComObject(e)
+            UtilityOPC.ReleaseServer(e)
             e = Nothing
             Return lst
         End Function

@@ -578,6 +578,10 @@ Namespace OPC.AE
 		''' </summary>
 		Public Sub Connect(ByVal all As Boolean)
 			If Not Connected Then
+				' Under Mono, COM activation is not available: the server is created by its ProgID.
+				If Type.GetType("Mono.Runtime") IsNot Nothing Then
+					mOPCserverObj = CreateObject(ServerNameProgID)
+				Else
 				Dim serverType As Type = Nothing
 				'Ricerca del server
 				If mNome.CLSIDIsValid Then
@@ -616,6 +620,7 @@ Namespace OPC.AE
 				End If
 				'Creazione server object
 				mOPCserverObj = Activator.CreateInstance(serverType)
+				End If
 				'Cast del server object
 				mOPCServer = CType(mOPCserverObj, IOPCEventServer)
 				If mOPCServer Is Nothing Then
@@ -694,14 +699,14 @@ Namespace OPC.AE
 					End Try
 					mShutdownCookie = 0
 				End If
-				Dim refCount As Integer = Marshal.ReleaseComObject(mShutdownCPoint)
+				UtilityOPC.ReleaseServer(mShutdownCPoint)
 				mShutdownCPoint = Nothing
 			End If
 			mPointContainer = Nothing
 			'Rilascio degli oggetti
 			mOPCCommon = Nothing
 			If mOPCserverObj IsNot Nothing Then
-				Dim refCount As Integer = Marshal.ReleaseComObject(mOPCserverObj)
+				UtilityOPC.ReleaseServer(mOPCserverObj)
 				mOPCserverObj = Nothing
 			End If
 		End Sub
@@ -1008,7 +1013,7 @@ Namespace OPC.AE
 				Dim newCond As New Condition
 				newCond.Name = condName.Name
 				newCond.Source = src.QualifiedName
-				newCond.CategoryID = cat.ID
+				newCond.CategoryID = condName.CategoryID
 				mConditions.Add(newCond)
 			Next
 		End Sub
@@ -1149,8 +1154,7 @@ Namespace OPC.AE
 			End If
 		End Sub
 		''' <summary>
-		''' Same as getCondition32 for the 64-bit layout. Unlike the 32-bit path, AcknowledgerID and
-		''' Comment are copied only when AckRequired is False.
+		''' Same as getCondition32 for the 64-bit layout.
 		''' </summary>
 		Private Sub getCondition64(ByVal cond As Condition, ByRef pInput As IntPtr, ByVal deallocate As Boolean)
 			If Not pInput = IntPtr.Zero Then
@@ -1184,10 +1188,8 @@ Namespace OPC.AE
 					.SubCondLastActive = DateTime.FromFileTime(opcCondition.ftSubCondLastActive)
 					.CondLastActive = DateTime.FromFileTime(opcCondition.ftCondLastActive)
 					.CondLastInactive = DateTime.FromFileTime(opcCondition.ftCondLastInactive)
-					If Not .AckRequired Then
-						.AcknowledgerID = opcCondition.szAcknowledgerID
-						.Comment = opcCondition.szComment
-					End If
+					.AcknowledgerID = opcCondition.szAcknowledgerID
+					.Comment = opcCondition.szComment
 					' Get di nomi, descrizioni, definizioni e gravità delle sottocondizioni
 					Dim scNames As String() = UtilityOPC.GetUnicodeStrings(opcCondition.pszSCNames, opcCondition.dwNumSCs, deallocate)
 					Dim scSeverities As Integer() = UtilityOPC.GetInt32s(opcCondition.pdwSCSeverities, opcCondition.dwNumSCs, deallocate)

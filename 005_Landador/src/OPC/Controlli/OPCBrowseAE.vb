@@ -350,7 +350,7 @@ Namespace OPC.Controlli
         Public Sub AddAllTags()
             If tv.Nodes.Count > 0 Then
                 Dim lst As New ArrayList()
-                addItemIDs(lst, tv.TopNode)
+                addItemIDs(lst, tv.Nodes(0))
                 Dim appo As Array = lst.ToArray(GetType(String))
                 ' The event is raised only when at least one source was found.
                 If lst.Count > 0 Then RaiseEvent ConnectsSources(appo)

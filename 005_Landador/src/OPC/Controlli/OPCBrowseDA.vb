@@ -271,7 +271,7 @@ Partial Public Class OPCBrowseDA
     Public Sub AddAllTags()
         If tv.Nodes.Count > 0 Then
             Dim mItemIDs As New List(Of String)
-            addItemIDs2(mItemIDs, CType(tv.TopNode, BrowserNode))
+            addItemIDs2(mItemIDs, CType(tv.Nodes(0), BrowserNode))
             ' ConnectsTags is not raised for an empty result.
             If mItemIDs.Count > 0 Then
                 RaiseEvent ConnectsTags(mItemIDs)

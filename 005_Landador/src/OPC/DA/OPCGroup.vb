@@ -767,7 +767,7 @@ Namespace OPC.DA
                     mCallbackCookie = 0
                 End If
 
-                Dim i As Integer = Marshal.ReleaseComObject(mCallbackCPoint)
+                UtilityOPC.ReleaseServer(mCallbackCPoint)
                 mCallbackCPoint = Nothing
             End If
 
@@ -779,7 +779,7 @@ Namespace OPC.DA
             mOPCAsyncIO2 = Nothing
 
             If Not (mOPCGroupStateMgt Is Nothing) Then
-                Dim r As Integer = Marshal.ReleaseComObject(mOPCGroupStateMgt)
+                UtilityOPC.ReleaseServer(mOPCGroupStateMgt)
                 mOPCGroupStateMgt = Nothing
             End If
 
@@ -1270,7 +1270,7 @@ Namespace OPC.DA
                     arrRes(pos).hServer = Marshal.ReadInt32(CType(pTmp, System.IntPtr))
                     arrRes(pos).vtCanonicalDataType = Marshal.ReadInt16(CType(pTmp + 4, System.IntPtr))
                     arrRes(pos).dwAccessRights = CType(Marshal.ReadInt32(CType(pTmp + 8, System.IntPtr)), OPC_ACCESS_RIGHTS)
-                    Dim Tmp As Integer = Marshal.ReadInt32(CType(pTmp + 16, System.IntPtr))
+                    Dim Tmp As Long = Marshal.ReadInt64(CType(pTmp + 16, System.IntPtr))
                     If Tmp <> 0 Then
                         Dim MemoriaDaLiberare As Integer = Marshal.ReadInt32(CType(pTmp + 12, System.IntPtr))
                         If MemoriaDaLiberare > 0 Then

@@ -50,10 +50,10 @@ Public Class OPCItemCollection
     End Property
 
     ''' <summary>
-    ''' Indexing by a string searches by item ID, not by key. It is a linear scan, the first match
-    ''' wins, and it returns Nothing if there is none.
+    ''' Searches by item ID, not by key. It is a linear scan, the first match wins, and it returns
+    ''' Nothing if there is none.
     ''' </summary>
-    Default Public ReadOnly Property ItemByItemID(ByVal itemID As String) As OPCItem
+    Public ReadOnly Property ItemByItemID(ByVal itemID As String) As OPCItem
         Get
             For Each item As OPCItem In Me
                 If item.ItemID = itemID Then Return item

@@ -89,7 +89,7 @@ Namespace OPC.DA
 
             mNome = New OPCServerName With {
                 .ProgID = progID,
-                .CLSID = Guid.Empty
+                .CLSID = Global.System.Guid.Empty
                 }
 
             mNode = node
@@ -179,6 +179,10 @@ Namespace OPC.DA
                 OnLogTrace(getLogString("Connect"))
 
                 'connect to the com server
+                ' Under Mono, COM activation is not available: the server is created by its ProgID.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                    mOPCserverObj = CreateObject(ServerNameProgID)
+                Else
                 Dim typ As Type = Nothing
 
                 If mNome.CLSIDIsValid Then
@@ -199,7 +203,7 @@ Namespace OPC.DA
                     ' If the ProgID could not be resolved (the error is already reported),
                     ' GetTypeFromProgID is tried directly. With throwOnError True, it throws if
                     ' the ProgID is unknown.
-                    If progClsId <> Guid.Empty Then
+                    If progClsId <> Global.System.Guid.Empty Then
                         ' The resolved CLSID is stored, so later connects take the CLSID path and
                         ' skip the lookup.
                         mNome.CLSID = progClsId
@@ -222,6 +226,7 @@ Namespace OPC.DA
 
 
                 mOPCserverObj = Activator.CreateInstance(typ)
+                End If
 
                 mOPCServer = DirectCast(mOPCserverObj, IOPCServer)
                 If (mOPCServer Is Nothing) Then
@@ -332,7 +337,7 @@ Namespace OPC.DA
                     mShutdownCookie = 0
                 End If
 
-                Marshal.ReleaseComObject(mShutdownCPoint)
+                UtilityOPC.ReleaseServer(mShutdownCPoint)
                 mShutdownCPoint = Nothing
             End If
 
@@ -341,7 +346,7 @@ Namespace OPC.DA
 
             ' The server object is released last, after the interfaces obtained from it.
             If mOPCserverObj IsNot Nothing Then
-                Marshal.ReleaseComObject(mOPCserverObj)
+                UtilityOPC.ReleaseServer(mOPCserverObj)
                 mOPCserverObj = Nothing
             End If
 
@@ -617,7 +622,7 @@ Namespace OPC.DA
                         .mData = Nothing
                     End If
 
-                    vpvDatas = vpvDatas + 16
+                    vpvDatas = vpvDatas + UtilityOPC.VariantConstSize
 
                 End With
 
