@@ -72,15 +72,18 @@ Namespace Extensions
 
 #Region "Encryption"
 
-        ' AES-256 with a key derived from the passphrase (PBKDF2); a random IV leads the cipher text,
-        ' and the whole is written in Base64.
+        ' AES-256 with a key derived from the passphrase (PBKDF2); a random IV leads the cipher text and
+        ' an HMAC-SHA256 of both closes it, so another passphrase or altered text is always refused.
+        ' The whole is written in Base64.
         Private ReadOnly Salt As Byte() = Encoding.UTF8.GetBytes("Landador.Extensions")
         Private Const Iterations As Integer = 1000
+        Private Const MacLength As Integer = 32
 
-        Private Function creaAes(passphrase As String) As Aes
+        Private Function creaChiavi(passphrase As String, ByRef macKey As Byte()) As Aes
             Dim aes As Aes = Aes.Create()
             Using kdf As New Rfc2898DeriveBytes(If(passphrase, String.Empty), Salt, Iterations)
                 aes.Key = kdf.GetBytes(32)
+                macKey = kdf.GetBytes(32)
             End Using
             Return aes
         End Function
@@ -91,7 +94,8 @@ Namespace Extensions
         <Extension>
         Public Function EncryptToString(s As String, passphrase As String) As String
             If String.IsNullOrEmpty(s) Then Return String.Empty
-            Using aes As Aes = creaAes(passphrase)
+            Dim macKey As Byte() = Nothing
+            Using aes As Aes = creaChiavi(passphrase, macKey)
                 aes.GenerateIV()
                 Using ms As New MemoryStream()
                     ms.Write(aes.IV, 0, aes.IV.Length)
@@ -99,28 +103,37 @@ Namespace Extensions
                         Dim data As Byte() = Encoding.UTF8.GetBytes(s)
                         cs.Write(data, 0, data.Length)
                     End Using
-                    Return Convert.ToBase64String(ms.ToArray())
+                    Dim body As Byte() = ms.ToArray()
+                    Using hmac As New HMACSHA256(macKey)
+                        Return Convert.ToBase64String(body.Concat(hmac.ComputeHash(body)).ToArray())
+                    End Using
                 End Using
             End Using
         End Function
 
         ''' <summary>
         ''' Decrypts a string written by EncryptToString with the same passphrase; Nothing or empty
-        ''' gives an empty string. Text that is not such a string, or another passphrase, throws
-        ''' (FormatException or CryptographicException).
+        ''' gives an empty string. Text that is not Base64 throws FormatException; another passphrase
+        ''' or text not written by EncryptToString throws CryptographicException.
         ''' </summary>
         <Extension>
         Public Function DecryptFromString(s As String, passphrase As String) As String
             If String.IsNullOrEmpty(s) Then Return String.Empty
             Dim data As Byte() = Convert.FromBase64String(s)
-            Using aes As Aes = creaAes(passphrase)
+            Dim macKey As Byte() = Nothing
+            Using aes As Aes = creaChiavi(passphrase, macKey)
                 Dim ivLength As Integer = aes.BlockSize \ 8
-                If data.Length <= ivLength Then Throw New CryptographicException("The encrypted text is too short.")
+                If data.Length <= ivLength + MacLength Then Throw New CryptographicException("The encrypted text is too short.")
+                Dim bodyLength As Integer = data.Length - MacLength
+                Using hmac As New HMACSHA256(macKey)
+                    Dim mac As Byte() = hmac.ComputeHash(data, 0, bodyLength)
+                    If Not mac.SequenceEqual(data.Skip(bodyLength)) Then Throw New CryptographicException("Wrong key or altered text.")
+                End Using
                 Dim iv(ivLength - 1) As Byte
                 Array.Copy(data, iv, ivLength)
                 aes.IV = iv
                 Using decryptor = aes.CreateDecryptor(),
-                      ms As New MemoryStream(data, ivLength, data.Length - ivLength),
+                      ms As New MemoryStream(data, ivLength, bodyLength - ivLength),
                       cs As New CryptoStream(ms, decryptor, CryptoStreamMode.Read),
                       reader As New StreamReader(cs, Encoding.UTF8)
                     Return reader.ReadToEnd()
