@@ -94,10 +94,14 @@ Namespace McLog
         End Function
 
         Private Sub addGroup(title As String, ParamArray ctls() As Control)
-            Dim gb As New GroupBox With {.Text = title, .Width = 420, .AutoSize = True}
-            Dim fl As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .FlowDirection = FlowDirection.TopDown, .AutoSize = True, .WrapContents = False}
-            fl.Controls.AddRange(ctls)
-            gb.Controls.Add(fl)
+            Dim gb As New GroupBox With {.Text = title, .Width = 420}
+            Dim y As Integer = 20
+            For Each c As Control In ctls
+                c.Location = New Point(10, y)
+                y += c.Height + 6
+                gb.Controls.Add(c)
+            Next
+            gb.Height = y + 4
             mPanel.Controls.Add(gb)
         End Sub
 

@@ -179,6 +179,7 @@ Namespace C1.Win.C1FlexGrid
                             Case "DataType" : c.DataType = Type.GetType(v)
                             Case "TextAlign" : c.TextAlign = CType([Enum].Parse(GetType(TextAlignEnum), v), TextAlignEnum)
                             Case "ComboList" : c.ComboList = v
+                            Case "AllowEditing" : c.AllowEditing = CBool(v)
                         End Select
                     Next
                 Next
@@ -575,8 +576,11 @@ Namespace C1.Win.C1FlexGrid
         Private Function IsBoolCell(row As Integer, col As Integer) As Boolean
             Return row >= mRows.Fixed AndAlso (mCols(col).DataType Is GetType(Boolean) OrElse TypeOf GetData(row, col) Is Boolean)
         End Function
+        Private Function CanEdit(row As Integer, col As Integer) As Boolean
+            Return AllowEditing AndAlso mCols(col).AllowEditing AndAlso row >= mRows.Fixed AndAlso col >= mCols.Fixed
+        End Function
         Private Function HasButton(row As Integer, col As Integer) As Boolean
-            Return AllowEditing AndAlso row = mRow AndAlso col = mCol AndAlso mCols(col).ComboList = "..."
+            Return CanEdit(row, col) AndAlso row = mRow AndAlso col = mCol AndAlso mCols(col).ComboList = "..."
         End Function
 
         Private Sub ShowCell(row As Integer)
@@ -952,15 +956,14 @@ Namespace C1.Win.C1FlexGrid
 
 #Region " Editing "
         Private Sub ToggleCheck(r As Integer, c As Integer)
-            If Not AllowEditing Then Return
+            If Not CanEdit(r, c) Then Return
             Dim v As Object = GetData(r, c)
             If SetData(r, c, Not (TypeOf v Is Boolean AndAlso CBool(v))) Then RaiseEvent AfterEdit(Me, New RowColEventArgs(r, c))
         End Sub
 
         ''' <summary>Shows a TextBox over the cell; Enter or leaving it stores the text, Esc drops it.</summary>
         Private Sub StartEditing(r As Integer, c As Integer)
-            If Not AllowEditing OrElse r < mRows.Fixed OrElse c < mCols.Fixed OrElse r >= mRows.Count OrElse c >= mCols.Count Then Return
-            If IsBoolCell(r, c) Then Return
+            If r < 0 OrElse c < 0 OrElse r >= mRows.Count OrElse c >= mCols.Count OrElse Not CanEdit(r, c) OrElse IsBoolCell(r, c) Then Return
             Dim pd As PropertyDescriptor = If(BoundItem(r) Is Nothing, Nothing, BoundProperty(c))
             If pd IsNot Nothing AndAlso pd.IsReadOnly Then Return
             ShowCell(r)

@@ -119,6 +119,7 @@ Namespace C1.Win.C1FlexGrid
         Public Property ImageAlign As ImageAlignEnum = ImageAlignEnum.LeftCenter
         ''' <summary>"..." shows a button in the current cell that raises CellButtonClick.</summary>
         Public Property ComboList As String = ""
+        Public Property AllowEditing As Boolean = True
 
         Friend Sub New(grid As C1FlexGrid)
             mGrid = grid
@@ -156,7 +157,7 @@ Namespace C1.Win.C1FlexGrid
 
         Friend Sub New(grid As C1FlexGrid)
             mGrid = grid
-            Count = 1
+            mList.Add(New Column(grid))
         End Sub
         Default Public ReadOnly Property Item(index As Integer) As Column
             Get
