@@ -110,7 +110,7 @@ Namespace OPC
     ''' </summary>
     ''' <value>The object to marshal the calls to the component’s event handlers.</value>
     ''' <returns>Encapsulated invocation target.</returns>
-    <Browsable(False), DefaultValue(Nothing)>
+    <Browsable(False), DefaultValue(CType(Nothing, String))>
     Public Property SynchronizingObject As ISynchronizeInvoke
       Get
         Return mSynchronizingObject
