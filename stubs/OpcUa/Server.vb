@@ -451,88 +451,88 @@ Namespace Opc.Ua.Server
 
         Friend Sub ServiceActivateSession(header As RequestHeader, token As UserIdentityToken)
             Run(header, RequestType.ActivateSession, Function(c)
-                                                          mInternal.Sessions.ActivateSession(c.Session, token, mConfiguration.ServerConfiguration.UserTokenPolicies)
-                                                          Return True
-                                                      End Function)
+                mInternal.Sessions.ActivateSession(c.Session, token, mConfiguration.ServerConfiguration.UserTokenPolicies)
+                Return True
+            End Function)
         End Sub
 
         Friend Sub ServiceCloseSession(header As RequestHeader)
             Run(header, RequestType.CloseSession, Function(c)
-                                                       mInternal.Subscriptions.DeleteAll(c.Session)
-                                                       mInternal.Sessions.CloseSession(c.Session)
-                                                       Return True
-                                                   End Function)
+                mInternal.Subscriptions.DeleteAll(c.Session)
+                mInternal.Sessions.CloseSession(c.Session)
+                Return True
+            End Function)
         End Sub
 
         Friend Function ServiceRead(header As RequestHeader, nodesToRead As ReadValueIdCollection, timestamps As TimestampsToReturn) As DataValueCollection
             Return Run(header, RequestType.Read, Function(c)
-                                                     Dim r As New DataValueCollection()
-                                                     For Each n In nodesToRead
-                                                         Dim dv As DataValue = mInternal.Master.Read(Context(c), n.NodeId, n.AttributeId)
-                                                         If timestamps = TimestampsToReturn.Neither OrElse timestamps = TimestampsToReturn.Server Then dv.SourceTimestamp = DateTime.MinValue
-                                                         If timestamps = TimestampsToReturn.Neither OrElse timestamps = TimestampsToReturn.Source Then dv.ServerTimestamp = DateTime.MinValue
-                                                         r.Add(dv)
-                                                     Next
-                                                     Return r
-                                                 End Function)
+                Dim r As New DataValueCollection()
+                For Each n In nodesToRead
+                    Dim dv As DataValue = mInternal.Master.Read(Context(c), n.NodeId, n.AttributeId)
+                    If timestamps = TimestampsToReturn.Neither OrElse timestamps = TimestampsToReturn.Server Then dv.SourceTimestamp = DateTime.MinValue
+                    If timestamps = TimestampsToReturn.Neither OrElse timestamps = TimestampsToReturn.Source Then dv.ServerTimestamp = DateTime.MinValue
+                    r.Add(dv)
+                Next
+                Return r
+            End Function)
         End Function
 
         Friend Function ServiceWrite(header As RequestHeader, nodesToWrite As WriteValueCollection) As StatusCodeCollection
             Return Run(header, RequestType.Write, Function(c)
-                                                      Dim r As New StatusCodeCollection()
-                                                      For Each w In nodesToWrite
-                                                          r.Add(mInternal.Master.Write(Context(c), w))
-                                                      Next
-                                                      Return r
-                                                  End Function)
+                Dim r As New StatusCodeCollection()
+                For Each w In nodesToWrite
+                    r.Add(mInternal.Master.Write(Context(c), w))
+                Next
+                Return r
+            End Function)
         End Function
 
         Friend Function ServiceBrowse(header As RequestHeader, view As ViewDescription, nodesToBrowse As BrowseDescriptionCollection) As BrowseResultCollection
             Return Run(header, RequestType.Browse, Function(c)
-                                                       Dim r As New BrowseResultCollection()
-                                                       For Each b In nodesToBrowse
-                                                           r.Add(mInternal.Master.Browse(b))
-                                                       Next
-                                                       Return r
-                                                   End Function)
+                Dim r As New BrowseResultCollection()
+                For Each b In nodesToBrowse
+                    r.Add(mInternal.Master.Browse(b))
+                Next
+                Return r
+            End Function)
         End Function
 
         Friend Function ServiceCall(header As RequestHeader, methodsToCall As CallMethodRequestCollection) As CallMethodResultCollection
             Return Run(header, RequestType.Call, Function(c)
-                                                     Dim r As New CallMethodResultCollection()
-                                                     For Each m In methodsToCall
-                                                         r.Add(mInternal.Master.Call(Context(c), m))
-                                                     Next
-                                                     Return r
-                                                 End Function)
+                Dim r As New CallMethodResultCollection()
+                For Each m In methodsToCall
+                    r.Add(mInternal.Master.Call(Context(c), m))
+                Next
+                Return r
+            End Function)
         End Function
 
         Friend Function ServiceCreateSubscription(header As RequestHeader, publishingInterval As Double, enabled As Boolean) As Subscription
             Return Run(header, RequestType.CreateSubscription, Function(c)
-                                                                   Dim s As New Subscription(c.Session)
-                                                                   s.PublishingInterval = Math.Max(publishingInterval, mConfiguration.ServerConfiguration.MinPublishingInterval)
-                                                                   s.Diagnostics.PublishingInterval = s.PublishingInterval
-                                                                   s.PublishingEnabled = enabled
-                                                                   mInternal.Subscriptions.Add(s)
-                                                                   Return s
-                                                               End Function)
+                Dim s As New Subscription(c.Session)
+                s.PublishingInterval = Math.Max(publishingInterval, mConfiguration.ServerConfiguration.MinPublishingInterval)
+                s.Diagnostics.PublishingInterval = s.PublishingInterval
+                s.PublishingEnabled = enabled
+                mInternal.Subscriptions.Add(s)
+                Return s
+            End Function)
         End Function
 
         Friend Function ServiceModifySubscription(header As RequestHeader, id As UInteger, publishingInterval As Double, enabled As Boolean) As Double
             Return Run(header, RequestType.ModifySubscription, Function(c)
-                                                                   Dim s As Subscription = mInternal.Subscriptions.Find(c.Session, id)
-                                                                   s.PublishingInterval = Math.Max(publishingInterval, mConfiguration.ServerConfiguration.MinPublishingInterval)
-                                                                   s.Diagnostics.PublishingInterval = s.PublishingInterval
-                                                                   s.PublishingEnabled = enabled
-                                                                   Return s.PublishingInterval
-                                                               End Function)
+                Dim s As Subscription = mInternal.Subscriptions.Find(c.Session, id)
+                s.PublishingInterval = Math.Max(publishingInterval, mConfiguration.ServerConfiguration.MinPublishingInterval)
+                s.Diagnostics.PublishingInterval = s.PublishingInterval
+                s.PublishingEnabled = enabled
+                Return s.PublishingInterval
+            End Function)
         End Function
 
         Friend Sub ServiceDeleteSubscription(header As RequestHeader, id As UInteger)
             Run(header, RequestType.DeleteSubscriptions, Function(c)
-                                                             mInternal.Subscriptions.Delete(mInternal.Subscriptions.Find(c.Session, id))
-                                                             Return True
-                                                         End Function)
+                mInternal.Subscriptions.Delete(mInternal.Subscriptions.Find(c.Session, id))
+                Return True
+            End Function)
         End Sub
 
         ''' <summary>Adds a monitored item; a node or attribute the server does not have gives a bad result.</summary>
@@ -556,27 +556,27 @@ Namespace Opc.Ua.Server
 
         Friend Sub ServiceSetMonitoringMode(header As RequestHeader, subscriptionId As UInteger, itemId As UInteger, mode As MonitoringMode)
             Run(header, RequestType.SetMonitoringMode, Function(c)
-                                                           Dim s As Subscription = mInternal.Subscriptions.Find(c.Session, subscriptionId)
-                                                           SyncLock s.Items
-                                                               Dim item As MonitoredItem = Nothing
-                                                               If Not s.Items.TryGetValue(itemId, item) Then Throw New ServiceResultException(StatusCodes.BadMonitoredItemIdInvalid)
-                                                               ' a disabled item sends its current value again once it is re-enabled.
-                                                               If mode = MonitoringMode.Disabled Then item.Last = Nothing
-                                                               item.Mode = mode
-                                                           End SyncLock
-                                                           Return True
-                                                       End Function)
+                Dim s As Subscription = mInternal.Subscriptions.Find(c.Session, subscriptionId)
+                SyncLock s.Items
+                    Dim item As MonitoredItem = Nothing
+                    If Not s.Items.TryGetValue(itemId, item) Then Throw New ServiceResultException(StatusCodes.BadMonitoredItemIdInvalid)
+                    ' a disabled item sends its current value again once it is re-enabled.
+                    If mode = MonitoringMode.Disabled Then item.Last = Nothing
+                    item.Mode = mode
+                End SyncLock
+                Return True
+            End Function)
         End Sub
 
         Friend Sub ServiceDeleteMonitoredItem(header As RequestHeader, subscriptionId As UInteger, itemId As UInteger)
             Run(header, RequestType.DeleteMonitoredItems, Function(c)
-                                                              Dim s As Subscription = mInternal.Subscriptions.Find(c.Session, subscriptionId)
-                                                              SyncLock s.Items
-                                                                  s.Items.Remove(itemId)
-                                                              End SyncLock
-                                                              s.Diagnostics.MonitoredItemCount = s.MonitoredItemCount
-                                                              Return True
-                                                          End Function)
+                Dim s As Subscription = mInternal.Subscriptions.Find(c.Session, subscriptionId)
+                SyncLock s.Items
+                    s.Items.Remove(itemId)
+                End SyncLock
+                s.Diagnostics.MonitoredItemCount = s.MonitoredItemCount
+                Return True
+            End Function)
         End Sub
 
         ''' <summary>Samples every enabled item and returns the values that changed since they were last sent
