@@ -396,7 +396,7 @@ Public Class ServerConfig
 #End Region
 
 #Region "Tracing Configuration"
-    Private mTraceMasks As Integer = CInt(Utils.TraceMasks.Error)
+    Private mTraceMasks As Integer = CInt(Global.Opc.Ua.Utils.TraceMasks.Error)
 #End Region
 
 #End Region
