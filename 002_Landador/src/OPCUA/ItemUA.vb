@@ -91,7 +91,7 @@ Public Class ItemUA
                 .IndexRange = mMon.IndexRange
                 .Encoding = mMon.Encoding
                 ' The filter is cloned so the old and new items never share one filter object.
-                .Filter = DirectCast(Utils.Clone(mMon.Filter), MonitoringFilter)
+                .Filter = DirectCast(Opc.Ua.Utils.Clone(mMon.Filter), MonitoringFilter)
             End If
         End With
 
@@ -176,7 +176,7 @@ Public Class ItemUA
     Public Property Datatype() As BuiltInType
         Get
             If (Me.mValue.WrappedValue.TypeInfo Is Nothing) Then
-                Return TypeInfo.Unknown.BuiltInType
+                Return Opc.Ua.TypeInfo.Unknown.BuiltInType
             Else
                 ' A concrete type carried by the current value wins. The stored mDatatype is used
                 ' only while the value's type is Null.
@@ -202,7 +202,7 @@ Public Class ItemUA
             ElseIf (value = BuiltInType.ExtensionObject) Then
                 Me.mValue.WrappedValue = New [Variant](New ExtensionObject)
             Else
-                Me.mValue.WrappedValue = New [Variant](TypeInfo.GetDefaultValue(value))
+                Me.mValue.WrappedValue = New [Variant](Opc.Ua.TypeInfo.GetDefaultValue(value))
             End If
         End Set
     End Property
@@ -262,14 +262,14 @@ Public Class ItemUA
                 dimensions(ii) = 1
             Next ii
 
-            Me.mValue.Value = TypeInfo.CreateArray(Me.Datatype, dimensions)
+            Me.mValue.Value = Opc.Ua.TypeInfo.CreateArray(Me.Datatype, dimensions)
         End Set
     End Property
 
     Public ReadOnly Property DatatypeToString() As String
         Get
             If Me.mValue Is Nothing OrElse Me.mValue.WrappedValue.TypeInfo Is Nothing Then
-                Return Landador.OPCUA.Utility.FormUtils.TypeInfoToString(TypeInfo.Unknown)
+                Return Landador.OPCUA.Utility.FormUtils.TypeInfoToString(Opc.Ua.TypeInfo.Unknown)
             Else
                 Return Landador.OPCUA.Utility.FormUtils.TypeInfoToString(Me.mValue.WrappedValue.TypeInfo)
             End If
@@ -470,7 +470,7 @@ Public Class ItemUA
                 .Value.Value = Landador.OPCUA.Utility.FormUtils.CastTypeInfo(Me.Value.WrappedValue.TypeInfo, val)
             Else
                 Try
-                    .Value.Value = TypeInfo.Cast(val, Me.Datatype)
+                    .Value.Value = Opc.Ua.TypeInfo.Cast(val, Me.Datatype)
                 Catch ex As Exception
                     .Value.Value = Landador.OPCUA.Utility.FormUtils.CastTypeInfo(Me.Value.WrappedValue.TypeInfo, val)
                 End Try

@@ -45,7 +45,7 @@ Namespace OPCUA
         ''' <summary>
         ''' Replaces the info, for example with what was read from a file.
         ''' </summary>
-        Public Sub SetConfigurationInfo(ci As Configurazione.ConfigurationInfo)
+        Public Sub SetConfigurationInfo(ci As Configurazione.ConfigurationInfo) Implements IConfigurationFile.SetConfigurationInfo
             mConfigurationInfo = ci
         End Sub
 

@@ -441,7 +441,7 @@ Public Class SessionUA
         ' Host and port come from the URL typed by the user, the path from the advertised
         ' endpoint, so the connection goes where the user pointed even if the server advertises
         ' another host name.
-        Dim endpointUri = Utils.ParseUri(selectedEndpoint.EndpointUrl)
+        Dim endpointUri = Opc.Ua.Utils.ParseUri(selectedEndpoint.EndpointUrl)
         If endpointUri IsNot Nothing AndAlso endpointUri.Scheme = serverUri.Scheme Then
             Dim updater As New UriBuilder(endpointUri)
             updater.Host = serverUri.DnsSafeHost

@@ -1,6 +1,6 @@
 Imports System
 
-Namespace Risorse
+Namespace Risorse.Modulo
 	
 ''' <summary>
 '''  Classe di risorse fortemente tipizzata per la ricerca di stringhe localizzate e così via.

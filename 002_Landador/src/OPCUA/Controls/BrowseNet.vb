@@ -330,7 +330,7 @@ Namespace OPCUA.Controls
 
                 Catch ex As Exception
                     'If the Endpoint fetch fails, note the error in the console
-                    Utils.Trace("DISCOVERY ERROR - Could not fetch endpoints from url: {0}. Error=({2}){1}", url, ex.Message, ex.GetType())
+                    Opc.Ua.Utils.Trace("DISCOVERY ERROR - Could not fetch endpoints from url: {0}. Error=({2}){1}", url, ex.Message, ex.GetType())
                 Finally
                     If client IsNot Nothing Then client.Close()
                 End Try
@@ -376,14 +376,14 @@ Namespace OPCUA.Controls
             End If
 
             If discoveryUrls Is Nothing OrElse discoveryUrls.Count = 0 Then
-                discoveryUrls = New StringCollection(Utils.DiscoveryUrls)
+                discoveryUrls = New StringCollection(Opc.Ua.Utils.DiscoveryUrls)
             End If
 
             ' expand URLs with the computer name.
             Dim urls As New StringCollection()
 
             For Each discoveryUrl In discoveryUrls
-                urls.Add(Utils.Format(discoveryUrl, computer))
+                urls.Add(Opc.Ua.Utils.Format(discoveryUrl, computer))
             Next
 
             ' runs the async operation on a thread pool task.
@@ -408,7 +408,7 @@ Namespace OPCUA.Controls
                 For Each discoveryUrl In discoveryUrls
 
                     ' URLs that cannot be parsed are skipped.
-                    Dim uri As Uri = Utils.ParseUri(discoveryUrl)
+                    Dim uri As Uri = Opc.Ua.Utils.ParseUri(discoveryUrl)
 
                     If uri IsNot Nothing Then
                         ' success if discover any contactable servers.
@@ -421,7 +421,7 @@ Namespace OPCUA.Controls
                 ' no servers found.
                 onUpdateServers(Nothing)
             Catch e As Exception
-                Utils.Trace(e, "Unexpected error discovering servers.")
+                Opc.Ua.Utils.Trace(e, "Unexpected error discovering servers.")
             End Try
 
         End Sub
@@ -465,7 +465,7 @@ Namespace OPCUA.Controls
                 Return True
             Catch ex As Exception
                 'If the Servers could not be fetched, note the error in the console
-                Utils.Trace("DISCOVERY ERROR - Could not fetch servers from url: {0}. Error=({2}){1}", discoveryUrl, ex.Message, ex.GetType())
+                Opc.Ua.Utils.Trace("DISCOVERY ERROR - Could not fetch servers from url: {0}. Error=({2}){1}", discoveryUrl, ex.Message, ex.GetType())
                 Return False
             Finally
                 If client IsNot Nothing Then
@@ -497,7 +497,7 @@ Namespace OPCUA.Controls
                 Dim mustClear As Boolean = (myServerNode.Nodes.Count = 1) AndAlso (myServerNode.Nodes(0).ImageIndex = Icona.Info)
 
                 If servers IsNot Nothing Then
-                    For Each server In servers
+                    For Each server As ApplicationDescription In servers
                         ' This runs on the UI thread and fetches endpoints over the network. The
                         ' UI waits for each server until it answers or times out.
                         Dim sNode As BrowserNode = getServerNode(server)
