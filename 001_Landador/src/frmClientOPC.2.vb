@@ -412,7 +412,8 @@ Partial Class frmClientOPC
                         e.Cancel = True
                         Exit Sub
                     Case MsgBoxResult.Yes
-                        Me.mnuFileSalva_Click(Nothing, Nothing)
+                        ' A cancelled or failed save keeps the window open.
+                        If Not Me.salvaProgetto() Then e.Cancel = True : Exit Sub
                 End Select
 
             End If
@@ -668,6 +669,7 @@ Partial Class frmClientOPC
                     .Modificato = False
                 End If
                 .Logger.WriteInfo(TestiCommon.ProjectLoad.FormatWith(nomeFile), True)
+                Me.aggiornaFileRecenti(nomeFile)
 
             Catch ex As Exception
                 .Logger.WriteError(ex.Message, True)

@@ -44,6 +44,7 @@ Partial Friend Class frmClientOPC
                 ' Modificato is cleared again after the rebuild, so the project opens as
                 ' unmodified whatever the rebuild steps set.
                 .Modificato = False
+                aggiornaFileRecenti(nomeFile)
             Catch ex As Exception
                 .Logger.WriteError(ex.Message, True)
                 TabControl.SelectedIndex = 5
@@ -247,7 +248,7 @@ Partial Friend Class frmClientOPC
             result = MsgBox(Risorse.TestiComuni.ProgettoModificato, MsgBoxStyle.Information Or MsgBoxStyle.YesNoCancel)
 
             If result = MsgBoxResult.Cancel Then Exit Sub
-            If result = MsgBoxResult.Yes Then msFileSalva.PerformClick()
+            If result = MsgBoxResult.Yes AndAlso Not salvaProgetto() Then Exit Sub
         End If
 
         chiudiProgetto()
@@ -270,13 +271,13 @@ Partial Friend Class frmClientOPC
             risposta = MsgBox(Risorse.TestiComuni.ProgettoModificato, MsgBoxStyle.Information Or MsgBoxStyle.YesNoCancel)
 
             If risposta = MsgBoxResult.Cancel Then Exit Sub
-            If risposta = MsgBoxResult.Yes Then msFileSalva.PerformClick()
+            If risposta = MsgBoxResult.Yes AndAlso Not salvaProgetto() Then Exit Sub
         End If
 
-        ' The project is closed before the dialog opens, so cancelling the dialog still leaves an
-        ' empty project.
-        chiudiProgetto()
+        ' The project is closed only once a file is chosen, so cancelling the dialog keeps the
+        ' current project and its file name.
         If (openFileDialog.ShowDialog() = DialogResult.OK) Then
+            chiudiProgetto()
             ApriProgetto(openFileDialog.FileName)
         End If
     End Sub

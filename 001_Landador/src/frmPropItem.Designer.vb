@@ -99,8 +99,8 @@ Partial Class frmPropItem
         '
         'cmbDataTypeRequest
         '
-        Me.cmbDataTypeRequest.DataSource = Me.DS
-        Me.cmbDataTypeRequest.DisplayMember = "DataType.Str"
+        Me.cmbDataTypeRequest.DataSource = Me.DS.DataType
+        Me.cmbDataTypeRequest.DisplayMember = "Str"
         Me.cmbDataTypeRequest.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         resources.ApplyResources(Me.cmbDataTypeRequest, "cmbDataTypeRequest")
         Me.cmbDataTypeRequest.Name = "cmbDataTypeRequest"

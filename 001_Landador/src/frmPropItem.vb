@@ -93,7 +93,7 @@ Friend Class frmPropItem
     Private Sub toForm()
         With mItem
             txtItemID.Text = .ItemID
-            cmbDataTypeRequest.SelectedValue = .RequestedDataType
+            cmbDataTypeRequest.SelectedValue = CShort(.RequestedDataType)
             txtAccessPath.Text = .AccessPath
             lblClientHandle.Text = UtilityOPC.IntegerToHex(.ClientHandle)
             lblCanonicalDataType.Text = UtilityOPC.VarEnumToString(.CanonicalDataType)
