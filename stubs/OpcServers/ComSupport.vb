@@ -187,16 +187,15 @@ Namespace OpcServers
         End Function
 
         Public Function Skip(celt As Integer) As Integer Implements IEnumString.Skip
-            mPos = Math.Min(mPos + celt, mNames.Length)
-            Return If(mPos < mNames.Length, 0, 1)
+            Throw New NotImplementedException
         End Function
 
         Public Sub Reset() Implements IEnumString.Reset
-            mPos = 0
+            Throw New NotImplementedException
         End Sub
 
         Public Sub Clone(ByRef ppenum As IEnumString) Implements IEnumString.Clone
-            ppenum = New EnumString(mNames) With {.mPos = mPos}
+            Throw New NotImplementedException
         End Sub
     End Class
 
@@ -216,12 +215,6 @@ Namespace OpcServers
             mIid = iid
             mContainer = container
         End Sub
-
-        Friend ReadOnly Property Iid As Guid
-            Get
-                Return mIid
-            End Get
-        End Property
 
         Friend Function Sinks() As Object()
             SyncLock mSinks
