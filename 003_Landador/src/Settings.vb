@@ -1,3 +1,5 @@
+Imports Landador.Configurazione
+
 Public Class Settings
     Inherits Configurazione.UserSettingsBase
 
@@ -146,10 +148,10 @@ Public Class Settings
             Try
                 Return UserSettingsBase.Restore(Of Settings)(file)
             Catch e As Exception
-                Return New Settings
+                Return New Settings(file)
             End Try
         Else
-            Return New Settings
+            Return New Settings(file)
         End If
     End Function
 #End Region

@@ -15,8 +15,9 @@ Module modMain
     <STAThread>
     Sub Main()
         ' A non-interactive process runs as a service, so the forms application is skipped and the
-        ' service is initialized directly.
-        If Environment.UserInteractive Then
+        ' service is initialized directly. Mono always reports a non-interactive process: there the
+        ' service host (mono-service) runs the program in an application domain of its own.
+        If Environment.UserInteractive OrElse (Type.GetType("Mono.Runtime") IsNot Nothing AndAlso AppDomain.CurrentDomain.IsDefaultAppDomain()) Then
             If Not isProcessCommandLine() Then
                 Try
                     Dim appl As My.MyApp = New My.MyApp

@@ -117,6 +117,7 @@ Public Class Project
 	''' Dictionary delle variabili
 	''' </summary>
 	Private ReadOnly mDictionaryVars As New Dictionary(Of Modbus.Variable, Mapping.Mapping)
+	<XmlIgnore()>
 	Public ReadOnly Property DictionaryVars As Dictionary(Of Modbus.Variable, Mapping.Mapping)
 		Get
 			Return mDictionaryVars

@@ -41,7 +41,7 @@ Partial Class frmMain
 		Dim n As Integer
 
 		For n = 0 To nodo.Nodes.Count - 1
-			eliminaMemoryArea(nodo.Nodes(n))
+			eliminaMemoryArea(nodo.Nodes(0))
 		Next
 		mLandadorApplication.Progetto.Slaves.Remove(nodo.Slave.Name)
 		nodo.Remove()

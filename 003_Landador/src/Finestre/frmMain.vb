@@ -58,6 +58,7 @@ Partial Friend Class frmMain
     Dim mHeight2 As Integer
     Dim mSettingsReaded As Boolean = False
     Dim mStatoFinestra As FormWindowState = FormWindowState.Normal
+    Dim mOraUltimoRefreshGrid As Date
 
     Private mModbusSlaveApplication As ModbusSlaveApplication
 

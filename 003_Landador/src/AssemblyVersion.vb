@@ -1,0 +1,25 @@
+''' <summary>
+''' The program's own icon and About logo, taken from the executable, and whether CSV import/export
+''' is offered (it is not implemented, so its menus stay hidden).
+''' </summary>
+Friend Module AssemblyVersion
+
+    Friend ReadOnly Property Icon As System.Drawing.Icon
+        Get
+            Return System.Drawing.Icon.ExtractAssociatedIcon(GetType(AssemblyVersion).Assembly.Location)
+        End Get
+    End Property
+
+    Friend ReadOnly Property LogoAbout As System.Drawing.Image
+        Get
+            Return Icon.ToBitmap()
+        End Get
+    End Property
+
+    Friend ReadOnly Property ImportEnabled As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
+End Module

@@ -1,0 +1,24 @@
+Namespace My
+
+    ''' <summary>
+    ''' The program's application class: modMain.Main runs it; it prepares LandadorApplication through
+    ''' Init and shows its main form.
+    ''' </summary>
+    Friend Class MyApp
+        Inherits Microsoft.VisualBasic.ApplicationServices.WindowsFormsApplicationBase
+
+        Public Sub New()
+            MyBase.New(ApplicationServices.AuthenticationMode.Windows)
+            Me.IsSingleInstance = False
+            Me.EnableVisualStyles = True
+            Me.ShutdownStyle = ApplicationServices.ShutdownMode.AfterMainFormCloses
+        End Sub
+
+        Protected Overrides Sub OnCreateMainForm()
+            modMain.LandadorApplication.Init(True, True)
+            Me.MainForm = modMain.LandadorApplication.FormMain
+        End Sub
+
+    End Class
+
+End Namespace
