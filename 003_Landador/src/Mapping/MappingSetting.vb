@@ -66,25 +66,25 @@ Namespace Mapping
 
     Public ReadOnly Property ItemDA() As OPC.DA.OPCItem
       Get
-        If mOpcType = mapping.OpcType.DA Then Return mItemDA Else Return Nothing
+        If mOpcType = OpcType.DA Then Return mItemDA Else Return Nothing
       End Get
     End Property
 
     Public ReadOnly Property Subscription() As OPC.AE.Subscription
       Get
-        If mOpcType = mapping.OpcType.AE Then Return mSubscription Else Return Nothing
+        If mOpcType = OpcType.AE Then Return mSubscription Else Return Nothing
       End Get
     End Property
 
     Public ReadOnly Property Condition() As OPC.AE.Condition
       Get
-        If mOpcType = mapping.OpcType.AE Then Return mCondition Else Return Nothing
+        If mOpcType = OpcType.AE Then Return mCondition Else Return Nothing
       End Get
     End Property
 
     Public ReadOnly Property ItemUA() As OPCUA.ItemUA
       Get
-        If mOpcType = mapping.OpcType.UA Then Return mItemUA Else Return Nothing
+        If mOpcType = OpcType.UA Then Return mItemUA Else Return Nothing
       End Get
     End Property
 
@@ -98,9 +98,9 @@ Namespace Mapping
       Dim out = "Item: {0}, Property: {1}"
       Select Case mOpcType
         ' Each case reads only the fields of its own kind, matching the constructor that set them.
-        Case mapping.OpcType.DA : out = out.FormatWith(mItemDA.ItemID, mConnectedProperty.ToString())
-        Case mapping.OpcType.AE : out = "Subscription: {0}, Condition: {1}, Property: {2}".FormatWith(mSubscription.Name, mCondition.UniqueName, mConnectedProperty.ToString())
-        Case mapping.OpcType.UA : out = out.FormatWith(mItemUA.ID, mConnectedProperty.ToString())
+        Case OpcType.DA : out = out.FormatWith(mItemDA.ItemID, mConnectedProperty.ToString())
+        Case OpcType.AE : out = "Subscription: {0}, Condition: {1}, Property: {2}".FormatWith(mSubscription.Name, mCondition.UniqueName, mConnectedProperty.ToString())
+        Case OpcType.UA : out = out.FormatWith(mItemUA.ID, mConnectedProperty.ToString())
       End Select
       Return out
     End Function
@@ -235,7 +235,7 @@ Namespace Mapping
         ' Values are compared as text so that writes which would not change the variable are
         ' skipped. Only the first notification for this condition in a batch is handled; the
         ' others are ignored.
-        If value Is Nothing OrElse value.ToString() = MappedVar.GetValue().ToString() Then Exit For
+        If value Is Nothing OrElse value.ToString() = MappedVar.GetValue()?.ToString() Then Exit For
         MappedVar.Write(value)
         Exit For
       Next
@@ -260,7 +260,7 @@ Namespace Mapping
         Case ConnectedProperties.Second : value = CShort(t.Second)
         Case ConnectedProperties.Millisecond : value = CShort(t.Millisecond)
       End Select
-      If value Is Nothing OrElse value.ToString() = MappedVar.GetValue().ToString() Then Return
+      If value Is Nothing OrElse value.ToString() = MappedVar.GetValue()?.ToString() Then Return
       MappedVar.Write(value)
     End Sub
 

@@ -166,9 +166,9 @@ Public Class OpcUaMap
     ''' <param name="o">Value of the item to write.</param>
     Public Overrides Sub Write(o As Object)
         ' Writes are dropped silently unless this is a Value map and the item exists, has a value
-        ' and is in the Monitored state.
+        ' and is Connected (the state of a monitored item).
         If IsWritable AndAlso (mItem IsNot Nothing) AndAlso (mItem.Value IsNot Nothing) _
-                AndAlso (mItem.State = Landador.OPCUA.ConnectionState.Monitored) Then
+                AndAlso (mItem.State = Landador.OPCUA.ConnectionState.Connected) Then
 
             ' No write when the item's current string form already equals the new value's.
             If mItem.Value.ToString <> o.ToString Then
@@ -237,9 +237,9 @@ Public Class OpcUaMap
         If (mItem IsNot Nothing) AndAlso (mItem.Value IsNot Nothing) Then
             ' Good and Bad follow the status code severity. Every other case, including a missing
             ' value, is Uncertain.
-            If Opc.Ua.StatusCode.IsGood(mItem.Value.StatusCode) Then
+            If Global.Opc.Ua.StatusCode.IsGood(mItem.Value.StatusCode) Then
                 Return Quality.Good
-            ElseIf Opc.Ua.StatusCode.IsBad(mItem.Value.StatusCode) Then
+            ElseIf Global.Opc.Ua.StatusCode.IsBad(mItem.Value.StatusCode) Then
                 Return Quality.Bad
             Else
                 Return Quality.Uncertain
