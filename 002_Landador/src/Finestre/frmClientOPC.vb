@@ -1241,9 +1241,9 @@ Friend Class frmClientOPC
                 .Multiselect = False
                 .FilterIndex = 1
                 .RestoreDirectory = True
-                ' Visto che sta aprendo chiudo il progetto adesso cosi evito di essere bloccato dopo la open dialog
-                chiudiProgetto()
+                ' Il progetto si chiude solo se si sceglie un file: un Annulla lascia aperto quello corrente
                 If openfile.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                    chiudiProgetto()
                     ApriProgetto(.FileName)
                 End If
             End With

@@ -123,7 +123,10 @@ Friend Class frmPropItem
                     'N.B.àll'attribuzione del nodeID chiamo a cascata PropertyChanged di monitoredItemEX
                     Dim aNamespaceIndex As UShort
                     aNamespaceIndex = Decimal.ToUInt16(txtNamespaceIndex.Value)
-                    .MonitoredItem.StartNodeId = New NodeId(txtIdentifier.Text, aNamespaceIndex)
+                    ' Rebuilt (as a String id) only when edited, so numeric and GUID ids stay as they are.
+                    If aNamespaceIndex <> .MonitoredItem.StartNodeId.NamespaceIndex OrElse txtIdentifier.Text <> .MonitoredItem.StartNodeId.Identifier.ToString Then
+                        .MonitoredItem.StartNodeId = New NodeId(txtIdentifier.Text, aNamespaceIndex)
+                    End If
 
                     .MonitoringMode = CType(cmbMonitoringMode.SelectedIndex, MonitoringMode)
                     .SamplingInterval = Decimal.ToInt32(txtSamplingInterval.Value)

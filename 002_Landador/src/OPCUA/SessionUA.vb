@@ -101,6 +101,8 @@ Public Class SessionUA
             Return mName
         End Get
         Set(value As String)
+            ' A session in its project's collection keeps its key in step with the name.
+            If mParent IsNot Nothing AndAlso value <> mName AndAlso mParent.Sessions.Contains(Me) Then mParent.Sessions.ChangeKey(Me, value)
             mName = value
         End Set
     End Property

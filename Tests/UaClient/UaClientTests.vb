@@ -1,0 +1,108 @@
+Imports System.Threading
+Imports Opc.Ua
+Imports Landador.McLog
+Imports Landador.OPCUA
+
+Namespace UaClient
+
+    ''' <summary>
+    ''' A project of the UA client (002) joined as its main window joins it: a ClientInstance gives the
+    ''' project its configuration; a session to the stand-in's demo server holds a subscription with items
+    ''' on the Demo variables.
+    ''' </summary>
+    Public Class UaClientTests
+        Implements IDisposable
+
+        Private Const Url As String = "opc.tcp://localhost:48461/Demo"
+        Private ReadOnly mClient As ClientInstance
+        Private ReadOnly mFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "UaClientTests.mocua")
+
+        Public Sub New()
+            mClient = New ClientInstance(New Log("UaClientTests", IO.Path.Combine(IO.Path.GetTempPath(), "UaClientTests.log"), Nothing))
+            mClient.Project = New Project()
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mClient.Project.Dispose()
+            IO.File.Delete(mFile)
+        End Sub
+
+        Private Function AddSession(ParamArray nodeIds As String()) As SessionUA
+            Dim s As New SessionUA(Url)
+            mClient.Project.Sessions.Add(s)
+            Dim sb As New SubscriptionUA With {.Name = "Sottoscrizione1", .PublishingInterval = 100}
+            s.Subscriptions.Add(sb)
+            For Each id As String In nodeIds
+                Dim i As New ItemUA()
+                i.MonitoredItem.StartNodeId = NodeId.Parse(id)
+                sb.Items.Add(i)
+            Next
+            Return s
+        End Function
+
+        Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
+            Dim sw As Stopwatch = Stopwatch.StartNew()
+            Do Until condition()
+                If sw.ElapsedMilliseconds > 5000 Then Return False
+                Thread.Sleep(50)
+            Loop
+            Return True
+        End Function
+
+        <Fact>
+        Public Sub ConnectedItemValueArrivesAndChanges()
+            Dim item As ItemUA = AddSession("ns=2;s=Demo.Counter").Subscriptions(0).Items(0)
+            mClient.Project.Connect(True)
+
+            Assert.Equal(ConnectionState.Connected, item.State)
+            Assert.True(WaitFor(Function() StatusCode.IsGood(item.Value.StatusCode) AndAlso item.Value.Value IsNot Nothing))
+            Dim first As Object = item.Value.Value
+            Assert.True(WaitFor(Function() Not first.Equals(item.Value.Value)))
+        End Sub
+
+        <Fact>
+        Public Sub StoppedSessionStopsItsSubscriptionAndItems()
+            Dim s As SessionUA = AddSession("ns=2;s=Demo.Counter")
+            mClient.Project.Connect(True)
+            mClient.Project.Disconnect()
+
+            Assert.Equal(ConnectionState.Stopped, s.State)
+            Assert.Equal(ConnectionState.Stopped, s.Subscriptions(0).State)
+            Assert.Equal(ConnectionState.Stopped, s.Subscriptions(0).Items(0).State)
+        End Sub
+
+        <Fact>
+        Public Sub WrittenValueComesBack()
+            Dim item As ItemUA = AddSession("ns=2;s=Demo.Double").Subscriptions(0).Items(0)
+            mClient.Project.Connect(True)
+            Assert.True(WaitFor(Function() StatusCode.IsGood(item.Value.StatusCode)))
+
+            item.Write("12.5")
+
+            Assert.True(WaitFor(Function() 12.5.Equals(item.Value.Value)))
+        End Sub
+
+        <Fact>
+        Public Sub SavedProjectOpensWithTheSameSessions()
+            AddSession("ns=2;s=Demo.Double", "ns=2;s=Demo.Counter").Name = "Linea1"
+            mClient.Project.WriteToFile(mFile)
+
+            Dim p As Project = Project.ReadFromFile(mFile)
+
+            Dim s As SessionUA = p.Sessions("Linea1")
+            Assert.Equal(Url, s.URL)
+            Dim sb As SubscriptionUA = s.Subscriptions("Sottoscrizione1")
+            Assert.Equal({"ns=2;s=Demo.Double", "ns=2;s=Demo.Counter"}, sb.Items.Select(Function(i) i.MonitoredItem.StartNodeId.ToString()))
+        End Sub
+
+        <Fact>
+        Public Sub RenamedSessionIsFoundByItsNewName()
+            Dim s As SessionUA = AddSession()
+            s.Name = "Linea2"
+
+            Assert.Same(s, mClient.Project.Sessions("Linea2"))
+        End Sub
+
+    End Class
+
+End Namespace
