@@ -155,6 +155,8 @@ Friend MustInherit Class LandadorAppBase
         Set(value As Languages)
             mLanguage = value
             If mSetting IsNot Nothing Then mSetting.Language = value
+            ' Threads started later (timers, channel calls, tasks) follow the same language.
+            Globalization.CultureInfo.DefaultThreadCurrentUICulture = Threading.Thread.CurrentThread.CurrentUICulture
             mHTMLHelp = New Configurazione.HTMLHelp(Configurazione.App.Assembly & If(value = Languages.EN, "EN.CHM", "IT.CHM"))
             Call New Risorse.Configuration().Load()
         End Set
