@@ -97,7 +97,7 @@ Friend Class LandadorApplication
             Progetto.ProjectUA.Disconnect()
             If mClientInstance.Modificato Then
                 mProgetto.CheckMappings()
-                FormMain.AggiornaGrids(False)
+                FormMain.AggiornaGrids(True)
             End If
         End If
 
