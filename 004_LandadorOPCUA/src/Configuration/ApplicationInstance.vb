@@ -82,33 +82,91 @@ Public NotInheritable Class ApplicationInstance
         Dim subject As String = id.SubjectName
         If String.IsNullOrEmpty(subject) Then subject = "CN=" & configuration.ApplicationName
         If Not subject.Contains("=") Then subject = "CN=" & subject
+        Dim name() As Byte = New X500DistinguishedName(subject).RawData
+        Dim notBefore As DateTime = DateTime.UtcNow.AddDays(-1)
+        Dim months As Integer = If(lifeTimeInMonths = 0, CInt(CertificateFactory.DefaultLifeTime), CInt(lifeTimeInMonths))
+        ' The certificate is written in DER here (X.509 v3, sha256WithRSAEncryption), since
+        ' CertificateRequest is missing under Mono.
         Using rsa As New RSACryptoServiceProvider(If(keySize = 0, CInt(CertificateFactory.DefaultKeySize), CInt(keySize)))
-            Dim request As New CertificateRequest(New X500DistinguishedName(subject), rsa, HashAlgorithmName.SHA256, RSASignaturePadding.Pkcs1)
-            request.CertificateExtensions.Add(New X509BasicConstraintsExtension(False, False, 0, True))
-            request.CertificateExtensions.Add(New X509KeyUsageExtension(X509KeyUsageFlags.DigitalSignature Or X509KeyUsageFlags.NonRepudiation Or
-                X509KeyUsageFlags.KeyEncipherment Or X509KeyUsageFlags.DataEncipherment Or X509KeyUsageFlags.KeyCertSign, True))
-            request.CertificateExtensions.Add(New X509EnhancedKeyUsageExtension(New OidCollection From {New Oid("1.3.6.1.5.5.7.3.1"), New Oid("1.3.6.1.5.5.7.3.2")}, True))
-            If Not String.IsNullOrEmpty(configuration.ApplicationUri) Then
-                Dim san As New SubjectAlternativeNameBuilder()
-                san.AddUri(New Uri(configuration.ApplicationUri))
-                san.AddDnsName(Global.Opc.Ua.Utils.GetHostName())
-                request.CertificateExtensions.Add(san.Build())
-            End If
-            Dim notBefore As DateTimeOffset = DateTimeOffset.UtcNow.AddDays(-1)
-            Dim months As Integer = If(lifeTimeInMonths = 0, CInt(CertificateFactory.DefaultLifeTime), CInt(lifeTimeInMonths))
-            Using cert As X509Certificate2 = request.CreateSelfSigned(notBefore, notBefore.AddMonths(months))
+            Dim key As RSAParameters = rsa.ExportParameters(False)
+            Dim sha256Rsa() As Byte = der(&H30, CryptoConfig.EncodeOID("1.2.840.113549.1.1.11"), {5, 0})
+            Dim publicKey() As Byte = der(&H30, der(&H30, CryptoConfig.EncodeOID("1.2.840.113549.1.1.1"), {5, 0}),
+                                         der(&H3, {0}, der(&H30, int(key.Modulus), int(key.Exponent))))
+            Dim serial(15) As Byte
+            RandomNumberGenerator.Create().GetBytes(serial)
+            Dim altNames As New List(Of Byte())
+            If Not String.IsNullOrEmpty(configuration.ApplicationUri) Then altNames.Add(der(&H86, Text.Encoding.ASCII.GetBytes(configuration.ApplicationUri)))
+            altNames.Add(der(&H82, Text.Encoding.ASCII.GetBytes(Global.Opc.Ua.Utils.GetHostName())))
+            Dim extensions As New List(Of X509Extension) From {
+                New X509BasicConstraintsExtension(False, False, 0, True),
+                New X509KeyUsageExtension(X509KeyUsageFlags.DigitalSignature Or X509KeyUsageFlags.NonRepudiation Or
+                    X509KeyUsageFlags.KeyEncipherment Or X509KeyUsageFlags.DataEncipherment Or X509KeyUsageFlags.KeyCertSign, True),
+                New X509EnhancedKeyUsageExtension(New OidCollection From {New Oid("1.3.6.1.5.5.7.3.1"), New Oid("1.3.6.1.5.5.7.3.2")}, True),
+                New X509Extension("2.5.29.17", der(&H30, altNames.ToArray()), False)}
+            Dim tbs() As Byte = der(&H30, der(&HA0, der(&H2, {2})), int(serial), sha256Rsa, name,
+                der(&H30, time(notBefore), time(notBefore.AddMonths(months))), name, publicKey,
+                der(&HA3, der(&H30, extensions.Select(Function(e) der(&H30, CryptoConfig.EncodeOID(e.Oid.Value),
+                    If(e.Critical, New Byte() {1, 1, &HFF}, New Byte() {}), der(&H4, e.RawData))).ToArray())))
+            Dim signature() As Byte = rsa.SignData(tbs, "SHA256")
+            Using cert As New X509Certificate2(der(&H30, tbs, sha256Rsa, der(&H3, {0}, signature)))
                 Dim dir As String = storeDirectory(id)
-                Dim name As String = cert.GetNameInfo(X509NameType.SimpleName, False) & " [" & cert.Thumbprint & "]"
+                Dim fileName As String = cert.GetNameInfo(X509NameType.SimpleName, False) & " [" & cert.Thumbprint & "]"
                 Directory.CreateDirectory(Path.Combine(dir, "certs"))
                 Directory.CreateDirectory(Path.Combine(dir, "private"))
-                File.WriteAllBytes(Path.Combine(dir, "certs", name & ".der"), cert.Export(X509ContentType.Cert))
-                File.WriteAllBytes(Path.Combine(dir, "private", name & ".pfx"), cert.Export(X509ContentType.Pfx, String.Empty))
+                File.WriteAllBytes(Path.Combine(dir, "certs", fileName & ".der"), cert.Export(X509ContentType.Cert))
+                File.WriteAllBytes(Path.Combine(dir, "private", fileName & ".pfx"), pfx(cert, rsa))
                 id.SubjectName = subject
                 id.Thumbprint = cert.Thumbprint
                 id.Certificate = Nothing
             End Using
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The certificate with its private key as PKCS#12, without password.
+    ''' </summary>
+    Private Shared Function pfx(ByVal cert As X509Certificate2, ByVal rsa As RSA) As Byte()
+        Try
+            cert.PrivateKey = rsa
+            Return cert.Export(X509ContentType.Pfx, String.Empty)
+        Catch ex As PlatformNotSupportedException
+            ' Mono can't set PrivateKey: the PKCS12 class of its Mono.Security joins them.
+            Dim monoSecurity As Reflection.Assembly = Reflection.Assembly.Load("Mono.Security, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756")
+            Dim pkcs12 As Object = Activator.CreateInstance(monoSecurity.GetType("Mono.Security.X509.PKCS12"))
+            pkcs12.Password = String.Empty
+            pkcs12.AddCertificate(Activator.CreateInstance(monoSecurity.GetType("Mono.Security.X509.X509Certificate"), cert.RawData))
+            pkcs12.AddPkcs8ShroudedKeyBag(rsa)
+            Return pkcs12.GetBytes()
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' A DER element: tag, length and the parts one after the other.
+    ''' </summary>
+    Private Shared Function der(ByVal tag As Byte, ByVal ParamArray parts()() As Byte) As Byte()
+        Dim content() As Byte = parts.SelectMany(Function(p) p).ToArray()
+        Dim length As New List(Of Byte)
+        Dim n As Integer = content.Length
+        While n > 0
+            length.Insert(0, CByte(n And &HFF))
+            n >>= 8
+        End While
+        If content.Length >= &H80 Then length.Insert(0, CByte(&H80 Or length.Count))
+        If content.Length = 0 Then length.Add(0)
+        Return New Byte() {tag}.Concat(length).Concat(content).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A positive DER INTEGER from big-endian bytes.
+    ''' </summary>
+    Private Shared Function int(ByVal value() As Byte) As Byte()
+        If value(0) >= &H80 Then value = New Byte() {0}.Concat(value).ToArray()
+        Return der(&H2, value)
+    End Function
+
+    Private Shared Function time(ByVal value As DateTime) As Byte()
+        Return der(&H17, Text.Encoding.ASCII.GetBytes(value.ToString("yyMMddHHmmss", Globalization.CultureInfo.InvariantCulture) & "Z"))
+    End Function
 
     ''' <summary>
     ''' StorePath with %CommonApplicationData% style folders and environment variables expanded.
