@@ -435,9 +435,8 @@ Partial Friend Class frmClientOPC
             setStato(ng, ConnectionState.Disconnected)
         End If
 
-        ' Assigned after setStato, so the state change above runs with the connection type the
-        ' group had when created.
-        g.ConnectionType = ConnectionTypes.Private
+        ' Assigned after setStato; Subscribed is the type that receives data changes.
+        g.ConnectionType = ConnectionTypes.Subscribed
 
         Return ng
     End Function

@@ -149,7 +149,7 @@ Partial Class frmClientOPC
         cmsTVRefresh.Visible = True
         cmsTVAsyncRead.Visible = True
         cmsTVSyncRead.Visible = True
-        cmsTVRefresh.Enabled = CType(node, NodoGruppo).Gruppo.Status = ConnectionState.Connected
+        cmsTVRefresh.Enabled = CType(node, NodoGruppo).Gruppo.Status = ConnectionState.Started
       Case TipoNodo.ServerDA
         cmsTVRefresh.Visible = False
         cmsTVAsyncRead.Visible = False
