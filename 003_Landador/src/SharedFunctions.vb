@@ -121,57 +121,57 @@ Friend Class SharedFunctions
     ''' <summary>
     ''' Nothing, and any rank other than scalar or one-dimensional, gives NotSent.
     ''' </summary>
-    Public Shared Function BuildInTypeToDatatype(t As Opc.Ua.TypeInfo) As Modbus.ModbusSlaveDataType
+    Public Shared Function BuildInTypeToDatatype(t As Global.Opc.Ua.TypeInfo) As Modbus.ModbusSlaveDataType
         'Se cambiano qua i segni, cambiare anche nel metodo reciproco
         If t Is Nothing Then
             Return Modbus.ModbusSlaveDataType.NotSent
-        ElseIf t.ValueRank = Opc.Ua.ValueRanks.Scalar Then
+        ElseIf t.ValueRank = Global.Opc.Ua.ValueRanks.Scalar Then
             Select Case t.BuiltInType
-                Case Opc.Ua.BuiltInType.String
+                Case Global.Opc.Ua.BuiltInType.String
                     Return Modbus.ModbusSlaveDataType._STRING
                 ' A scalar ByteString is carried as an array of words, not as a string.
-                Case Opc.Ua.BuiltInType.ByteString
+                Case Global.Opc.Ua.BuiltInType.ByteString
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_WORD
-                Case Opc.Ua.BuiltInType.[Boolean]
+                Case Global.Opc.Ua.BuiltInType.[Boolean]
                     Return Modbus.ModbusSlaveDataType._BOOL
-                Case Opc.Ua.BuiltInType.SByte, Opc.Ua.BuiltInType.Int16
+                Case Global.Opc.Ua.BuiltInType.SByte, Global.Opc.Ua.BuiltInType.Int16
                     Return Modbus.ModbusSlaveDataType._INT
-                Case Opc.Ua.BuiltInType.Byte, Opc.Ua.BuiltInType.UInt16
+                Case Global.Opc.Ua.BuiltInType.Byte, Global.Opc.Ua.BuiltInType.UInt16
                     Return Modbus.ModbusSlaveDataType._WORD
-                Case Opc.Ua.BuiltInType.Int32, Opc.Ua.BuiltInType.[Integer]
+                Case Global.Opc.Ua.BuiltInType.Int32, Global.Opc.Ua.BuiltInType.[Integer]
                     Return Modbus.ModbusSlaveDataType._DINT
-                Case Opc.Ua.BuiltInType.UInt32, Opc.Ua.BuiltInType.[UInteger]
+                Case Global.Opc.Ua.BuiltInType.UInt32, Global.Opc.Ua.BuiltInType.[UInteger]
                     Return Modbus.ModbusSlaveDataType._DWORD
-                Case Opc.Ua.BuiltInType.Int64
+                Case Global.Opc.Ua.BuiltInType.Int64
                     Return Modbus.ModbusSlaveDataType._LINT
-                Case Opc.Ua.BuiltInType.UInt64
+                Case Global.Opc.Ua.BuiltInType.UInt64
                     Return Modbus.ModbusSlaveDataType._ULINT
-                Case Opc.Ua.BuiltInType.[Float]
+                Case Global.Opc.Ua.BuiltInType.[Float]
                     Return Modbus.ModbusSlaveDataType._REAL
-                Case Opc.Ua.BuiltInType.[Double]
+                Case Global.Opc.Ua.BuiltInType.[Double]
                     Return Modbus.ModbusSlaveDataType._QWORD
                 Case Else
                     Return Modbus.ModbusSlaveDataType.NotSent
             End Select
         ElseIf t.ValueRank = 1 Then
             Select Case t.BuiltInType
-                Case Opc.Ua.BuiltInType.[Boolean]
+                Case Global.Opc.Ua.BuiltInType.[Boolean]
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_BOOL
-                Case Opc.Ua.BuiltInType.SByte, Opc.Ua.BuiltInType.Int16
+                Case Global.Opc.Ua.BuiltInType.SByte, Global.Opc.Ua.BuiltInType.Int16
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_INT
-                Case Opc.Ua.BuiltInType.Byte, Opc.Ua.BuiltInType.UInt16
+                Case Global.Opc.Ua.BuiltInType.Byte, Global.Opc.Ua.BuiltInType.UInt16
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_WORD
-                Case Opc.Ua.BuiltInType.Int32, Opc.Ua.BuiltInType.[Integer]
+                Case Global.Opc.Ua.BuiltInType.Int32, Global.Opc.Ua.BuiltInType.[Integer]
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_DINT
-                Case Opc.Ua.BuiltInType.UInt32, Opc.Ua.BuiltInType.[UInteger]
+                Case Global.Opc.Ua.BuiltInType.UInt32, Global.Opc.Ua.BuiltInType.[UInteger]
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_DWORD
-                Case Opc.Ua.BuiltInType.Int64
+                Case Global.Opc.Ua.BuiltInType.Int64
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_LINT
-                Case Opc.Ua.BuiltInType.UInt64
+                Case Global.Opc.Ua.BuiltInType.UInt64
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_ULINT
-                Case Opc.Ua.BuiltInType.[Float]
+                Case Global.Opc.Ua.BuiltInType.[Float]
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_REAL
-                Case Opc.Ua.BuiltInType.[Double]
+                Case Global.Opc.Ua.BuiltInType.[Double]
                     Return Modbus.ModbusSlaveDataType._ARRAY_OF_QWORD
                 Case Else
                     Return Modbus.ModbusSlaveDataType.NotSent
@@ -184,13 +184,13 @@ Friend Class SharedFunctions
     ''' <summary>
     ''' A rank of -1 is scalar. Quality is UInt32 here, whereas the DA version uses VT_I2.
     ''' </summary>
-    Public Shared Function UAConnectedPropertiesToTypeInfo(ByVal item As OPCUA.ItemUA, ByVal p As Mapping.ConnectedProperties) As Opc.Ua.TypeInfo
-        Dim [Type] As Opc.Ua.TypeInfo = Nothing
+    Public Shared Function UAConnectedPropertiesToTypeInfo(ByVal item As OPCUA.ItemUA, ByVal p As Mapping.ConnectedProperties) As Global.Opc.Ua.TypeInfo
+        Dim [Type] As Global.Opc.Ua.TypeInfo = Nothing
         Select Case p
             Case Mapping.ConnectedProperties.Quality
-                [Type] = New Opc.Ua.TypeInfo(Opc.Ua.BuiltInType.UInt32, -1)
+                [Type] = New Global.Opc.Ua.TypeInfo(Global.Opc.Ua.BuiltInType.UInt32, -1)
             Case Mapping.ConnectedProperties.Timestamp
-                [Type] = New Opc.Ua.TypeInfo(Opc.Ua.BuiltInType.Int64, -1)
+                [Type] = New Global.Opc.Ua.TypeInfo(Global.Opc.Ua.BuiltInType.Int64, -1)
             Case Mapping.ConnectedProperties.Year,
                 Mapping.ConnectedProperties.Month,
                 Mapping.ConnectedProperties.Day,
@@ -198,7 +198,7 @@ Friend Class SharedFunctions
                 Mapping.ConnectedProperties.Minute,
                 Mapping.ConnectedProperties.Second,
                 Mapping.ConnectedProperties.Millisecond
-                [Type] = New Opc.Ua.TypeInfo(Opc.Ua.BuiltInType.Int16, -1)
+                [Type] = New Global.Opc.Ua.TypeInfo(Global.Opc.Ua.BuiltInType.Int16, -1)
             Case Mapping.ConnectedProperties.Value
                 ' Value takes its type from the current value. A Nothing TypeInfo makes
                 ' BuildInTypeToDatatype return NotSent.

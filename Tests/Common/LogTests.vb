@@ -7,7 +7,7 @@ Public Class LogTests
     <Fact>
     Public Sub AnEntryIsWrittenToTheFileUnlessItsKindIsExcluded()
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "prova.log")
-        Using log As New Log("Log di prova", file, Nothing)
+        Using log As New McLog.Log("Log di prova", file, Nothing)
             log.Impostazioni.TipiEsclusi.Add(TipoLog.Trace)
             log.WriteError("errore di lettura", True)
             log.WriteTrace("traccia", True)
@@ -24,7 +24,7 @@ Public Class LogTests
     Public Sub AFileOverItsSizeLimitIsSetAside()
         Dim file As String = Path.GetTempFileName()
         IO.File.WriteAllText(file, New String("x"c, 3000))
-        Using log As New Log("Log di prova", file, Nothing)
+        Using log As New McLog.Log("Log di prova", file, Nothing)
             log.Impostazioni.DimensioneMassimaFile = 2
             log.WriteInfo("nuovo", True)
         End Using

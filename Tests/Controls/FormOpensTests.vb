@@ -19,7 +19,7 @@ Public Class FormOpensTests
             f.Controls.Add(tc)
             f.Controls.Add(New NavigationBar With {.Dock = DockStyle.Bottom})
             f.Controls.Add(New RegExTextBox2 With {.Dock = DockStyle.Top})
-            Using log As New Log("prova", Nothing, logger)
+            Using log As New McLog.Log("prova", Nothing, logger)
                 f.Show()
                 log.WriteInfo("riga", True)
                 tc.SelectedTab = tpLog

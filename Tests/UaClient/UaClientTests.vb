@@ -18,7 +18,7 @@ Namespace UaClient
         Private ReadOnly mFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "UaClientTests.mocua")
 
         Public Sub New()
-            mClient = New ClientInstance(New Log("UaClientTests", IO.Path.Combine(IO.Path.GetTempPath(), "UaClientTests.log"), Nothing))
+            mClient = New ClientInstance(New McLog.Log("UaClientTests", IO.Path.Combine(IO.Path.GetTempPath(), "UaClientTests.log"), Nothing))
             mClient.Project = New Project()
         End Sub
 
