@@ -176,9 +176,9 @@ Partial Friend Class frmClientOPC
                     ' disconnette dal server, elimina i riferimenti agli eventi , a sottoscrizioni e items
                     ns.Server.Dispose()
 
-                    For Each n As TreeNode In nodo.Nodes
-
-                        elimina(n)
+                    ' Backwards, as for DA servers: each elimina removes its node from nodo.Nodes.
+                    For i As Integer = nodo.Nodes.Count - 1 To 0 Step -1
+                        elimina(nodo.Nodes(i))
                     Next
                     mOPCClientGUI.ServersAE.Remove(ns.Server)
                     ns.Remove()
