@@ -1,6 +1,9 @@
 Imports Landador.Controlli
 Imports Landador.McLog
 
+' Mono's WinForms driver deadlocks when forms are shown on parallel test threads: the tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class FormOpensTests
 
     ''' <summary>A form made of the shared controls and the grid shows and paints (needs a display: xvfb-run).</summary>
