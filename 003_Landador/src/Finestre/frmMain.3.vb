@@ -307,6 +307,8 @@ Partial Friend Class frmMain
 
             mNomeFile = NO_NAME
 
+            ' Mono keeps a cleared tree's selected node, so the grids would go on showing its area.
+            TV.SelectedNode = Nothing
             TV.Nodes.Clear()
             AggiornaGrids(False)
 
