@@ -353,6 +353,7 @@ Partial Class frmClientOPC
         imgItemMap.Add(OPC.Common.ConnectionState.NotConnected, Me.ilImmagini.Images(2)) 'NotConnected
         imgItemMap.Add(OPC.Common.ConnectionState.ConnectException, Me.ilImmagini.Images(1)) 'ConnectException
         imgItemMap.Add(OPC.Common.ConnectionState.Connected, Me.ilImmagini.Images(3)) 'Connected
+        imgItemMap.Add(OPC.Common.ConnectionState.Subscribed, Me.ilImmagini.Images(0)) 'Subscribed
 
         With Me.gridItemDA.Cols(0)
             .ImageMap = imgItemMap

@@ -196,11 +196,11 @@ Partial Class frmClientOPC
   End Sub
 
   ''' <summary>
-  ''' Edits are dropped silently unless the item is connected and writeable or read-writeable.
+  ''' Edits are dropped silently unless the item is connected or started and writeable or read-writeable.
   ''' </summary>
   Private Sub gridItemDA_SetUnboundValue(sender As Object, e As C1.Win.C1FlexGrid.UnboundValueEventArgs) Handles gridItemDA.SetUnboundValue
     Dim gi As OPCItem = CType(gridItemDA.Rows(e.Row).DataSource, GridItem).Item
-    If (gi.Status <> ConnectionState.Connected) Then
+    If (gi.Status <> ConnectionState.Connected AndAlso gi.Status <> ConnectionState.Subscribed) Then
       Exit Sub
     End If
     If (gi.AccessRights <> OPC_ACCESS_RIGHTS.OPC_WRITEABLE AndAlso gi.AccessRights <> OPC_ACCESS_RIGHTS.OPC_READWRITEABLE) Then
