@@ -241,6 +241,7 @@ Friend MustInherit Class LandadorAppBase
             .Impostazioni = mSetting.SettingsLog,
             .DateTimeFormat = mSetting.DateTimeFormat.DateTimeMs
         }
+        AddHandler msLogger.EntryShown, AddressOf sendLog
         mProgetto = New Driver.Project
         initLicense(isSoftwareLicense, isHardwareLicense)
         ServiceBase.Run(New LandadorService(DirectCast(Me, LandadorApplication)))
@@ -330,6 +331,19 @@ Friend MustInherit Class LandadorAppBase
             Next
         End Set
     End Property
+
+    ''' <summary>
+    ''' The service has no window: the entries its log shows go to the channel's clients.
+    ''' </summary>
+    Private Sub sendLog(sender As Object, e As McLog.LogEventArgs)
+        For Each c In Communication.ServiceChannel.ServiceChannels.ToArray()
+            Try
+                c.Callback?.SendLog(e.Message, e.Type)
+            Catch ex As Exception
+                mServiceLogger?.WriteTrace(ex.Message, True)
+            End Try
+        Next
+    End Sub
 
     ''' <summary>
     ''' Loads the project named in the service settings; when it can't be read, the service goes on

@@ -21,6 +21,12 @@ Namespace McLog
         Private mDisposed As Boolean
         Private mBinding As Boolean
 
+        ''' <summary>
+        ''' Raised for each entry shown (as the log control shows it), on the writer's thread, for
+        ''' owners that pass the entries on elsewhere.
+        ''' </summary>
+        Public Event EntryShown As LogEventHandler
+
         ''' <param name="name">Name of the log, written in the file when a new file begins.</param>
         ''' <param name="file">Log file; its folder is created when missing.</param>
         ''' <param name="ctl">Control that shows the entries, or Nothing.</param>
@@ -141,7 +147,10 @@ Namespace McLog
                 If imp.SysLogAbilitato Then sendSysLog(time, type, message, imp)
             End SyncLock
 
-            If visualizza AndAlso Not imp.NascondiInFinestra Then showLine(time, type, message)
+            If visualizza AndAlso Not imp.NascondiInFinestra Then
+                showLine(time, type, message)
+                RaiseEvent EntryShown(Me, New LogEventArgs(message, type))
+            End If
         End Sub
 
         ''' <summary>

@@ -535,7 +535,7 @@ Public Class Project
 				Try
 					' Each group has its own Try, so one failing group does not stop the remaining
 					' groups from being activated.
-					If g.Status = [OPC].Common.ConnectionState.Disconnected Then g.SetStatus([OPC].Common.ConnectionState.Connected, True)
+					If g.Status = [OPC].Common.ConnectionState.Disconnected Then g.SetStatus([OPC].Common.ConnectionState.Started, True)
 				Catch ex As Exception
 					Me.showOPCError(g.Name, ex)
 				End Try
@@ -556,7 +556,7 @@ Public Class Project
 			For Each s In server.Subscriptions
 				Try
 					If s.Status = [OPC].Common.ConnectionState.Disconnected Then
-						s.SetStatus([OPC].Common.ConnectionState.Connected)
+						s.SetStatus([OPC].Common.ConnectionState.Started)
 						' The flag is checked again after each Refresh. Once the server stops
 						' reporting the capability, the remaining conditions are skipped.
 						If server.GetConditionStateImplemented Then

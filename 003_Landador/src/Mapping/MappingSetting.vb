@@ -203,6 +203,16 @@ Namespace Mapping
       End Get
     End Property
 
+    ''' <summary>
+    ''' Connecting the server rebuilds its conditions: once the subscription runs, the map follows the
+    ''' server's condition of the same name, whose state the start then refreshes.
+    ''' </summary>
+    Private Sub mSubscription_StatusChanged(ByVal sender As Object, ByVal e As OPC.AE.StatusChangedEventArgs) Handles mSubscription.StatusChanged
+      If mCondition IsNot Nothing AndAlso mSubscription.Parent.Conditions.Contains(mCondition.UniqueName) Then
+        Condition = mSubscription.Parent.Conditions(mCondition.UniqueName)
+      End If
+    End Sub
+
     Private Sub mSubscription_EventChanged(ByVal sender As Object, ByVal e As OPC.AE.EventChangedEventArgs) Handles mSubscription.EventChanged
       updateVarMapNotification(e.Notifications)
     End Sub
