@@ -27,12 +27,12 @@ Namespace Client
         End Function
 
         ''' <summary>The main form, a Friend member of OPCClientGUI.</summary>
-        Private Shared Function form(gui As OPCClientGUI) As Form
+        Friend Shared Function form(gui As OPCClientGUI) As Form
             Return CType(GetType(OPCClientGUI).GetProperty("FormMain", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(gui), Form)
         End Function
 
         ''' <summary>A member of the main form (field, property or method), whatever its access.</summary>
-        Private Shared Function member(gui As OPCClientGUI, name As String, ParamArray args As Object()) As Object
+        Friend Shared Function member(gui As OPCClientGUI, name As String, ParamArray args As Object()) As Object
             Dim f As Form = form(gui)
             Const flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
             Dim p As PropertyInfo = f.GetType.GetProperty(name, flags)
@@ -42,11 +42,11 @@ Namespace Client
             Return m.Invoke(f, args)
         End Function
 
-        Private Shared Sub click(gui As OPCClientGUI, menuItem As String)
+        Friend Shared Sub click(gui As OPCClientGUI, menuItem As String)
             CType(member(gui, menuItem), ToolStripMenuItem).PerformClick()
         End Sub
 
-        Private Shared Function tree(gui As OPCClientGUI) As TreeView
+        Friend Shared Function tree(gui As OPCClientGUI) As TreeView
             Return CType(member(gui, "tvConnessioni"), TreeView)
         End Function
 
