@@ -335,7 +335,7 @@ Friend Class TestiDLL
     End Property
     
     '''<summary>
-    '''  Looks up a localized string similar to PC Locale.
+    '''  Looks up a localized string similar to Ora Locale.
     '''</summary>
     Friend Shared ReadOnly Property PCLocale() As String
         Get
