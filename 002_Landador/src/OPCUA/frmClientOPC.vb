@@ -171,8 +171,9 @@ Namespace OPCUA
             ' apply configuration.
             If mConfiguration IsNot Nothing Then
                 ' A console is allocated so Console output is visible from a Windows Forms
-                ' process. It is freed afterwards whether or not the steps threw.
-                Call Win32.Kernel32.AllocConsole()
+                ' process. It is freed afterwards whether or not the steps threw. Elsewhere (Mono)
+                ' there is no kernel32, and the output already reaches the terminal.
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then Call Win32.Kernel32.AllocConsole()
 
                 Try
                     ' Install recreates the application certificate, while uninstall only deletes
@@ -181,15 +182,15 @@ Namespace OPCUA
                         Console.WriteLine("Installazione in corso...")
                         '
                         ' delete the existing certificate
-                        Global.Landador.OPCUA.Configuration.ApplicationInstance.DeleteApplicationInstanceCertificate(mConfiguration).ConfigureAwait(False)
-                        Global.Landador.OPCUA.Configuration.ApplicationInstance.CreateApplicationInstanceCertificate(mConfiguration, Opc.Ua.CertificateFactory.DefaultKeySize, Opc.Ua.CertificateFactory.DefaultLifeTime).ConfigureAwait(False)
+                        Global.Landador.OPCUA.Configuration.ApplicationInstance.DeleteApplicationInstanceCertificate(mConfiguration).GetAwaiter().GetResult()
+                        Global.Landador.OPCUA.Configuration.ApplicationInstance.CreateApplicationInstanceCertificate(mConfiguration, Opc.Ua.CertificateFactory.DefaultKeySize, Opc.Ua.CertificateFactory.DefaultLifeTime).GetAwaiter().GetResult()
                         Console.WriteLine("Installazione compleatata.")
                         Console.WriteLine()
                     Else
                         Console.WriteLine("Disinstallazione in corso...")
                         '
                         ' delete the existing certificate
-                        Global.Landador.OPCUA.Configuration.ApplicationInstance.DeleteApplicationInstanceCertificate(mConfiguration).ConfigureAwait(False)
+                        Global.Landador.OPCUA.Configuration.ApplicationInstance.DeleteApplicationInstanceCertificate(mConfiguration).GetAwaiter().GetResult()
                         '
                         Console.WriteLine("Disinstallazione compleatata.")
                         Console.WriteLine()
@@ -201,7 +202,7 @@ Namespace OPCUA
                     mLogger.WriteException(ex.Message, True)
                 End Try
 
-                Call Win32.Kernel32.FreeConsole()
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then Call Win32.Kernel32.FreeConsole()
             End If
         End Sub
 
