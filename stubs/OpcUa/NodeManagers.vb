@@ -448,9 +448,24 @@ Namespace Opc.Ua.Server
             sc.SecurityPolicies.Add(New ServerSecurityPolicy With {.SecurityMode = MessageSecurityMode.SignAndEncrypt, .SecurityPolicyUri = SecurityPolicies.Basic256Sha256, .SecurityLevel = 3})
             sc.UserTokenPolicies.Add(New UserTokenPolicy(UserTokenType.Anonymous))
             sc.UserTokenPolicies.Add(New UserTokenPolicy(UserTokenType.UserName))
+            Dim security As New SecurityConfiguration()
+            security.ApplicationCertificate.Certificate = SelfSignedCertificate("CN=OPC UA stand-in demo server, DC=" & Utils.GetHostName())
             Return New ApplicationConfiguration With {.ApplicationName = "OPC UA stand-in demo server (port " & url.Port & ")",
                 .ApplicationUri = "urn:" & Utils.GetHostName() & ":OpcUaStub:Demo:" & url.Port, .ProductUri = "urn:OpcUaStub",
-                .ApplicationType = ApplicationType.Server, .ServerConfiguration = sc, .SecurityConfiguration = New SecurityConfiguration()}
+                .ApplicationType = ApplicationType.Server, .ServerConfiguration = sc, .SecurityConfiguration = security}
+        End Function
+
+        ''' <summary>The certificate the secure endpoints show to clients (public part only), built with the
+        ''' X509CertificateBuilder of Mono.Security, as Mono has no CertificateRequest.</summary>
+        Private Shared Function SelfSignedCertificate(subject As String) As Security.Cryptography.X509Certificates.X509Certificate2
+            Dim monoSecurity As Reflection.Assembly = Reflection.Assembly.Load("Mono.Security, Version=4.0.0.0, Culture=neutral, PublicKeyToken=0738eb9f132ed756")
+            Using rsa As New Security.Cryptography.RSACryptoServiceProvider(2048)
+                Dim builder As Object = Activator.CreateInstance(monoSecurity.GetType("Mono.Security.X509.X509CertificateBuilder"), CByte(3))
+                builder.SerialNumber = Guid.NewGuid().ToByteArray() : builder.IssuerName = subject : builder.SubjectName = subject
+                builder.NotBefore = DateTime.UtcNow.AddDays(-1) : builder.NotAfter = DateTime.UtcNow.AddYears(1)
+                builder.SubjectPublicKey = rsa : builder.Hash = "SHA256"
+                Return New Security.Cryptography.X509Certificates.X509Certificate2(CType(builder.Sign(rsa), Byte()))
+            End Using
         End Function
 
         Protected Overrides Function CreateMasterNodeManager(server As IServerInternal, configuration As ApplicationConfiguration) As MasterNodeManager

@@ -101,10 +101,11 @@ Namespace OPCUA
         Private Sub mCertificateValidator_CertificateValidation(ByVal sender As Opc.Ua.CertificateValidator, ByVal e As Opc.Ua.CertificateValidationEventArgs) Handles mCertificateValidator.CertificateValidation
             If Me.SynchronizingObject IsNot Nothing Then
                 ' Re-runs this handler on the thread that owns the synchronizing object, so the
-                ' message box is shown on the UI thread.
+                ' message box is shown on the UI thread, and waits there for the answer, which e.Accept
+                ' must hold when the handler returns (a reconnect validates on a timer thread).
                 If Me.SynchronizingObject.InvokeRequired Then
                     Dim x As New Opc.Ua.CertificateValidationEventHandler(AddressOf mCertificateValidator_CertificateValidation)
-                    Me.SynchronizingObject.BeginInvoke(x, New Object() {sender, e})
+                    Me.SynchronizingObject.Invoke(x, New Object() {sender, e})
                     Return
                 End If
             End If
