@@ -617,6 +617,7 @@ sort:
 			msStrumentiUltimoProgetto.Checked = .CaricaUltimaConf
 			msStrumentiRidotto.Checked = .AvviaRidotto
 			msStrumentiTopMost.Checked = .TopMost
+			MyBase.TopMost = .TopMost
 		End With
 
 		If mLandadorApplication.Setting.AvviaRidotto Then

@@ -164,7 +164,7 @@ Partial Class frmMain
 
 			addView()
 
-			msAiutoAbout.Text &= Configurazione.App.Descrizione & " ..."
+			If Not msAiutoAbout.Text.EndsWith(Configurazione.App.Descrizione & " ...") Then msAiutoAbout.Text &= Configurazione.App.Descrizione & " ..."
 			MyImageList1.SetImageKeyTSI(msAiutoAbout, "AppIcon")
 			NI.Text = Configurazione.App.Descrizione
 

@@ -735,9 +735,10 @@ Partial Friend Class frmMapping
                         tipoDato = SharedFunctions.VarEnumToDatatype(tipoVar)
                         numElements = ModbusUIConfig.Config.Definition.ElencoTipoDati.FindByID(CInt(tipoDato)).NumElem
 
-                        ' An entry that is not a bit and follows packed bits restarts the bit
-                        ' cursor at 0.
+                        ' An entry that is not a bit and follows packed bits starts on the next
+                        ' register at bit 0 when the bits left a register partly filled.
                         If linkFirstBit AndAlso tipoDato <> Modbus.ModbusSlaveDataType.Bit Then
+                            If actualclientBit > 0 Then clientAddress += CUShort(1)
                             actualclientBit = 0
                         End If
 
@@ -835,6 +836,7 @@ Partial Friend Class frmMapping
                         numElements = ModbusUIConfig.Config.Definition.ElencoTipoDati.FindByID(CInt(tipoDato)).NumElem
 
                         If linkFirstBit AndAlso tipoDato <> Modbus.ModbusSlaveDataType.Bit Then
+                            If actualclientBit > 0 Then clientAddress += CUShort(1)
                             actualclientBit = 0
                         End If
 
