@@ -498,11 +498,13 @@ Public Class Project
 	Public Sub ConnectAll()
 		'Avvia gli server Modbus
 		For Each s In Me.mSlaves
-			' The Log handler is attached only when the slave is connected here. DisconnectModbus
-			' detaches it for every slave; RemoveHandler on an unattached handler does nothing.
+			' The Log handler is attached before connecting, so that the slave's listening or its
+			' failure is logged, and only once: DisconnectModbus detaches it for every slave;
+			' RemoveHandler on an unattached handler does nothing.
 			If Not s.IsConnected Then
-				s.Connect()
+				RemoveHandler s.Log, AddressOf Me.mSlave_Log
 				AddHandler s.Log, AddressOf Me.mSlave_Log
+				s.Connect()
 			End If
 		Next
 		'Avvia i Server OPC DA
