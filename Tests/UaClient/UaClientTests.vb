@@ -40,10 +40,10 @@ Namespace UaClient
             Return s
         End Function
 
-        Private Shared Function WaitFor(condition As Func(Of Boolean)) As Boolean
+        Private Shared Function WaitFor(condition As Func(Of Boolean), Optional timeout As Integer = 5000) As Boolean
             Dim sw As Stopwatch = Stopwatch.StartNew()
             Do Until condition()
-                If sw.ElapsedMilliseconds > 5000 Then Return False
+                If sw.ElapsedMilliseconds > timeout Then Return False
                 Thread.Sleep(50)
             Loop
             Return True
@@ -93,6 +93,73 @@ Namespace UaClient
             Assert.Equal(Url, s.URL)
             Dim sb As SubscriptionUA = s.Subscriptions("Sottoscrizione1")
             Assert.Equal({"ns=2;s=Demo.Double", "ns=2;s=Demo.Counter"}, sb.Items.Select(Function(i) i.MonitoredItem.StartNodeId.ToString()))
+        End Sub
+
+        <Fact>
+        Public Sub ItemOnAFieldOfAStructureShowsTheField()
+            Dim item As ItemUA = AddSession("ns=2;s=Demo.Structure").Subscriptions(0).Items(0)
+            item.Selezione = "Values|[1]"
+            mClient.Project.Connect(True)
+
+            Assert.True(WaitFor(Function() 2.Equals(item.Value.Value)))
+        End Sub
+
+        <Fact>
+        Public Sub StoppedItemConnectsAgain()
+            Dim item As ItemUA = AddSession("ns=2;s=Demo.Counter").Subscriptions(0).Items(0)
+            mClient.Project.Connect(True)
+            item.Disconnect()
+            Assert.Equal(ConnectionState.Stopped, item.State)
+
+            item.Connect()
+
+            Assert.True(WaitFor(Function() item.State = ConnectionState.Connected AndAlso StatusCode.IsGood(item.Value.StatusCode)))
+        End Sub
+
+        <Fact>
+        Public Sub RenamedSubscriptionIsDeletedByItsNewName()
+            Dim sb As SubscriptionUA = AddSession().Subscriptions(0)
+            sb.Name = "Veloce"
+
+            Assert.True(sb.Parent.Subscriptions.Remove("Veloce"))
+        End Sub
+
+        <Fact>
+        Public Sub SessionReconnectsWhenTheServerAnswersAgain()
+            Dim config As New ApplicationConfiguration With {.ApplicationName = "UaClientTests", .ApplicationType = ApplicationType.Server, .ServerConfiguration = New ServerConfiguration()}
+            config.ServerConfiguration.BaseAddresses.Add("opc.tcp://localhost:48467/Test")
+            Using server As New Global.Opc.Ua.Server.StandardServer()
+                server.Start(config)
+                Dim s As New SessionUA("opc.tcp://localhost:48467/Test") With {.KeepAliveInterval = 100}
+                mClient.Project.Sessions.Add(s)
+                s.Subscriptions.Add(New SubscriptionUA With {.PublishingInterval = 100})
+                Dim item As New ItemUA()
+                item.MonitoredItem.StartNodeId = VariableIds.Server_ServerStatus_CurrentTime
+                s.Subscriptions(0).Items.Add(item)
+                mClient.Project.Connect(True)
+
+                server.Stop()
+                Assert.True(WaitFor(Function() s.State = ConnectionState.Connecting))
+                server.Start(config)
+                Dim back As DateTime = DateTime.UtcNow
+
+                Assert.True(WaitFor(Function() s.State = ConnectionState.Connected AndAlso TypeOf item.Value.Value Is DateTime AndAlso CDate(item.Value.Value) > back, 20000))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SecureSessionConnectsWithTheServerCertificateAccepted()
+            ' as a project opens with its client configuration.
+            Dim p As New Project()
+            p.ClientConfig.AutoAcceptUntrustedCertificates = True
+            mClient.Project = p
+            Dim s As SessionUA = AddSession()
+            s.SecurityMode = MessageSecurityMode.SignAndEncrypt
+            s.SecurityPolicy = "Basic256Sha256"
+
+            s.Connect()
+
+            Assert.Equal(ConnectionState.Connected, s.State)
         End Sub
 
         <Fact>
