@@ -221,10 +221,12 @@ Namespace McLog
             Dim ctl As LoggerControl = mLogControl
             If ctl Is Nothing OrElse ctl.IsDisposed Then Return
             Dim target As ILogControl = ctl
-            If ctl.InvokeRequired Then
+            ' A control whose tab was never shown has no handle: its form's thread takes the entry.
+            Dim owner As Control = If(ctl.IsHandleCreated, ctl, If(ctl.TopLevelControl, ctl))
+            If owner.InvokeRequired Then
                 ' BeginInvoke keeps the order of the entries and does not wait for the UI thread.
                 Try
-                    ctl.BeginInvoke(New Action(Of DateTime, TipoLog, String)(AddressOf target.AddLine), time, type, message)
+                    owner.BeginInvoke(New Action(Of DateTime, TipoLog, String)(AddressOf target.AddLine), time, type, message)
                 Catch ex As InvalidOperationException
                     ' The control's window is gone.
                 End Try
