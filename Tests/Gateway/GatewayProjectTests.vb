@@ -1,0 +1,178 @@
+Imports System.IO
+Imports System.Reflection
+Imports Landador.Finestre
+Imports Landador.Mapping
+Imports Landador.Modbus
+Imports Landador.OPC.DA
+
+Namespace Gateway
+
+    ''' <summary>
+    ''' The gateway's window jobs, through LandadorApplication and its main form as the program joins
+    ''' them (needs a display: xvfb-run), on an OPC DA item of the stand-in server.
+    ''' </summary>
+    Public Class GatewayProjectTests
+        Implements IDisposable
+
+        Private ReadOnly mApp As New LandadorApplication
+        Private ReadOnly mForm As frmMain
+        Private ReadOnly mServer As New OPCServerDA("Landador.SimulationDA.1") With {.ID = 1}
+        Private ReadOnly mItem As OPCItem
+        Private ReadOnly mArea As New MemoryArea With {.Type = DataModel.HoldingRegister, .Length = 100}
+
+        Public Sub New()
+            mApp.Init(True, True)
+            mForm = mApp.FormMain
+            mForm.Show()
+            Application.DoEvents()
+            mApp.Progetto.ServersDA.Add(mServer)
+            mServer.Connect()
+            mItem = mServer.Groups.Add("G", 100, 0, 0, 0, -1).Items.Add("Memory.Int16", -1)
+            mServer.Groups(0).Items.Add("Memory.Boolean", -1)
+            mServer.Groups(0).Items.Add("Memory.Int32", -1)
+            mServer.Groups(0).SetStatus(Landador.OPC.Common.ConnectionState.Started, True)
+            waitTypes()
+            Dim slave As New ModbusSlave With {.Name = "S1", .Port = 15020}
+            slave.MemoryAreas.Add(New MemoryArea With {.Type = DataModel.Coils, .Length = 10})
+            slave.MemoryAreas.Add(mArea)
+            mApp.Progetto.Slaves.Add(slave)
+            invoke("updateTV")
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            mApp.Modificato = False
+            mForm.Close()
+            mServer.Dispose()
+        End Sub
+
+        ''' <summary>Waits for the server to give the items their types, as 001's window leaves them.</summary>
+        Private Sub waitTypes()
+            Dim t = Now
+            Do While mServer.Groups(0).Items.Cast(Of OPCItem).Any(Function(i) i.CanonicalDataType = Runtime.InteropServices.VarEnum.VT_EMPTY) AndAlso (Now - t).TotalSeconds < 10
+                Application.DoEvents()
+            Loop
+        End Sub
+
+        Private Function invoke(name As String, ParamArray args() As Object) As Object
+            Dim m = mForm.GetType().GetMethods(BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
+            Return m.Invoke(mForm, args)
+        End Function
+
+        ''' <summary>Adds a variable on the item as frmVariabili does, at the first free address.</summary>
+        Private Function addVariable() As Variable
+            Using f As New frmVariabili(mApp, mArea, Landador.Finestre.OpcType.DA)
+                f.Show(mForm)
+                f.GetType().GetMethod("applica", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                f.Close()
+            End Using
+            Return mArea.Variables.Last()
+        End Function
+
+        <Fact>
+        Public Sub VariablesGridShowsAddressAndDataType()
+            addVariable()
+            mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)
+            invoke("AggiornaGrids", True)
+            Assert.Equal("4x00001", mForm.grdVariabili.GetDataDisplay(1, 1))
+            Assert.Equal("INT", mForm.grdVariabili.GetDataDisplay(1, 2))
+        End Sub
+
+        <Fact>
+        Public Sub NewProjectEmptiesTreeAndGrid()
+            addVariable()
+            mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)
+            invoke("AggiornaGrids", True)
+            mApp.Modificato = False
+            invoke("fileNuovo")
+            Assert.Equal(0, mForm.TV.Nodes.Count)
+            Assert.Equal(1, mForm.grdVariabili.Rows.Count)
+            Assert.Empty(mApp.Progetto.Slaves)
+        End Sub
+
+        <Fact>
+        Public Sub SavedProjectReloadsWithSlavesAreasAndMappings()
+            Dim v = addVariable()
+            Dim file = Path.Combine(Path.GetTempPath(), "gateway-" & Guid.NewGuid().ToString("N") & ".o2m")
+            Try
+                Assert.True(CBool(invoke("fileSalva", file)))
+                invoke("fileApri", file)
+                Dim area = mApp.Progetto.Slaves("S1").MemoryAreas(mArea.Name)
+                Assert.Equal(2, mApp.Progetto.Slaves("S1").MemoryAreas.Count)
+                Dim m = mApp.Progetto.DictionaryVars(area.Variables.GetVariable(v.Name))
+                Assert.Equal("Memory.Int16", CType(m.Map1, OpcDaMap).Item.ItemID)
+                Assert.Equal(file, mForm.FileRecenti(0))
+            Finally
+                IO.File.Delete(file)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub VariableIsDuplicatedOnTheNextAddress()
+            Dim v = addVariable()
+            Using f As New frmVariabili(mApp, mArea, v, Landador.Finestre.OpcType.DA)
+                f.Show(mForm)
+                f.btnDuplica.PerformClick()
+                f.Close()
+            End Using
+            Assert.Equal(2, mArea.Variables.Count)
+            Assert.Equal(2US, mArea.Variables(1).AddressBase1)
+            Assert.Same(mItem, CType(mApp.Progetto.DictionaryVars(mArea.Variables(1)).Map1, OpcDaMap).Item)
+        End Sub
+
+        <Fact>
+        Public Sub DeletingASlaveRemovesItsAreasAndMappings()
+            addVariable()
+            invoke("eliminaSlave", mForm.TV.Nodes(0))
+            Assert.Empty(mApp.Progetto.Slaves)
+            Assert.Empty(mApp.Progetto.Mappings)
+            Assert.Equal(0, mForm.TV.Nodes.Count)
+        End Sub
+
+        <Fact>
+        Public Sub DroppedWordAfterBitsGoesOnTheNextRegister()
+            Using f As New frmMapping(mApp, CType(mForm.TV.Nodes(0), ModbusUI.NodoSlave), CType(mForm.TV.Nodes(0).Nodes(1), ModbusUI.NodoMemoryArea))
+                f.Show(mForm)
+                Application.DoEvents()
+                ' Int16, Boolean and Int32, dropped on the area's first register.
+                For r = f.grdOPC.Rows.Fixed To f.grdOPC.Rows.Count - 1
+                    f.grdOPC.Rows(r).Selected = f.grdOPC.Rows(r).UserData IsNot Nothing
+                Next
+                Dim p = f.grd.PointToScreen(New Point(5, CInt(f.grd.Rows(0).HeightDisplay * 1.5)))
+                f.grd.GetType().GetMethod("OnDragOver", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.grd, {New DragEventArgs(New DataObject("OPC"), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move)})
+                f.GetType().GetMethod("dragDropOPC", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                f.Close()
+            End Using
+            Dim bit = mArea.Variables.Single(Function(x) x.DataType = ModbusSlaveDataType.Bit)
+            Dim dword = mArea.Variables.Single(Function(x) x.DataType = ModbusSlaveDataType._DINT)
+            Assert.Equal(2US, bit.AddressBase1)
+            Assert.Equal(3US, dword.AddressBase1)
+        End Sub
+
+        <Fact>
+        Public Sub ChoosingTheSameLanguageKeepsOneAppNameInAbout()
+            invoke("setLanguage", Landador.Languages.EN)
+            invoke("setLanguage", Landador.Languages.EN)
+            Dim n = Landador.Configurazione.App.Descrizione
+            Assert.Equal(1, (mForm.msAiutoAbout.Text.Length - mForm.msAiutoAbout.Text.Replace(n, "").Length) \ n.Length)
+            Assert.True(mForm.msStrumentiInglese.Checked)
+        End Sub
+
+        <Fact>
+        Public Sub TopMostPreferenceIsKeptForTheNextStart()
+            mForm.msStrumentiTopMost.PerformClick()
+            mApp.Modificato = False
+            mForm.Close()
+            Dim app2 As New LandadorApplication
+            app2.Init(True, True)
+            app2.FormMain.Show()
+            Try
+                Assert.True(app2.FormMain.TopMost)
+            Finally
+                app2.FormMain.msStrumentiTopMost.PerformClick()
+                app2.FormMain.Close()
+            End Try
+        End Sub
+
+    End Class
+
+End Namespace
