@@ -78,6 +78,23 @@ Namespace Gateway
         End Sub
 
         <Fact>
+        Public Sub VariablesGridIsRefreshedWhenAValueChanges()
+            Dim v = addVariable()
+            mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)
+            invoke("AggiornaGrids", True)
+            Threading.Thread.Sleep(500)
+            Dim reset As Boolean
+            AddHandler mForm.bsVariable.ListChanged, Sub(s, e) reset = reset OrElse e.ListChangedType = ComponentModel.ListChangedType.Reset
+            Threading.Tasks.Task.Run(Sub() v.Value = 1234S).Wait()
+            Dim t = Now
+            Do Until reset OrElse (Now - t).TotalSeconds > 5
+                Application.DoEvents()
+            Loop
+            Assert.True(reset)
+            Assert.Equal("1234", mForm.grdVariabili.GetDataDisplay(1, 3))
+        End Sub
+
+        <Fact>
         Public Sub NewProjectEmptiesTreeAndGrid()
             addVariable()
             mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)

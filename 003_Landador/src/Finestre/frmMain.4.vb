@@ -379,7 +379,7 @@ sort:
   ''' Called with the slave whose values changed. It refreshes only when that slave or one of its
   ''' areas is selected, and never during a column drag.
   ''' </summary>
-  Public Sub VariablesUpdate(nodo As NodoSlave)
+  Public Sub VariablesUpdate(nodo As NodoSlave) Implements ModbusUI.IModbusSlaveForm.VariablesUpdate
     If TV.SelectedNode IsNot Nothing Then
       If mIsColumnResizing Then Exit Sub
       Dim nodoMA As TreeNode = TV.SelectedNode

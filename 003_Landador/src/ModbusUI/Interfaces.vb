@@ -23,6 +23,8 @@ Public Interface IModbusSlaveForm
     ReadOnly Property LogControl As McLog.ILogControl
     ''' <summary>The tree of slaves (NodoSlave) and their memory areas (NodoMemoryArea).</summary>
     Function GetTreeView() As TreeView
+    ''' <summary>Shows the values of the slave's variables again after they changed.</summary>
+    Sub VariablesUpdate(nodo As NodoSlave)
 End Interface
 
 ''' <summary>

@@ -11,6 +11,17 @@ Public Class NodoSlave
     Public Sub New(form As IModbusSlaveForm, slave As ModbusSlave)
         MyBase.New(slave.Name)
         Me.Slave = slave
+        mForm = form
+        AddHandler slave.ValuesChanged, AddressOf slave_ValuesChanged
+    End Sub
+
+    Private ReadOnly mForm As IModbusSlaveForm
+
+    ''' <summary>Values change on the driver's threads: the form shows them on its own thread.</summary>
+    Private Sub slave_ValuesChanged(sender As Object, e As EventArgs)
+        Dim tv As TreeView = TreeView
+        If mForm Is Nothing OrElse tv Is Nothing OrElse Not tv.IsHandleCreated Then Return
+        tv.BeginInvoke(New Action(Of NodoSlave)(AddressOf mForm.VariablesUpdate), Me)
     End Sub
 
     Public ReadOnly Property Slave As ModbusSlave
