@@ -95,6 +95,15 @@ Namespace Gateway
         End Sub
 
         <Fact>
+        Public Sub UaSessionStaysInTheProjectWhenTheUaWindowCloses()
+            invoke("msAddOPC_UA_Click", Nothing, EventArgs.Empty)
+            Dim ua = mApp.ClientInstance.GetType().GetProperty("FormMain", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(mApp.ClientInstance)
+            ua.GetType().GetMethod("aggiungiSessione", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(ua, New Object() {"opc.tcp://localhost:48400/OpcUaStub/Demo", Nothing})
+            mApp.ClientInstance.HideForm()
+            Assert.Equal(1, mApp.Progetto.ProjectUA.Sessions.Count)
+        End Sub
+
+        <Fact>
         Public Sub NewProjectEmptiesTreeAndGrid()
             addVariable()
             mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)

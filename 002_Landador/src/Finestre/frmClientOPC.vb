@@ -922,6 +922,7 @@ Friend Class frmClientOPC
             ' be shown again.
             e.Cancel = True
             Me.Hide()
+            Return
         ElseIf (mClientInstance.Modificato) Then
             Me.Activate()
             ' OkCancel (1) Or AbortRetryIgnore (2) gives 3, the Yes/No/Cancel button set. Cancel
