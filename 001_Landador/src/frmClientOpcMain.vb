@@ -409,7 +409,7 @@ Partial Friend Class frmClientOPC
       Get
         ' Date.MinValue means no timestamp has been received yet, so an empty cell is shown.
         If (Item IsNot Nothing AndAlso Item.TimeStamp > Date.MinValue) Then
-          Return Item.TimeStamp.ToString(mOPCClientGUI.Project.DateTimeFormat.DateTimeMs)
+          Return Item.TimeStamp.ToString(mOPCClientGUI.Setting.DateTimeFormat.DateTimeMs)
         Else
           Return String.Empty
         End If

@@ -95,6 +95,19 @@ Namespace Gateway
         End Sub
 
         <Fact>
+        Public Sub OpcWindowShowsTheProjectsItemsWithTheirTimeStamp()
+            invoke("msAddOPC_DA_Click", Nothing, EventArgs.Empty)
+            Dim gui = CType(invoke("get_mOPCClientGUI"), Landador.OPC.OPCClientGUI)
+            Dim tree = Client.ClientProjectTests.tree(gui)
+            tree.SelectedNode = tree.Nodes(0).Nodes(0)
+            Application.DoEvents()
+            Dim grid = CType(Client.ClientProjectTests.member(gui, "gridItemDA"), C1.Win.C1FlexGrid.C1FlexGrid)
+            Assert.Equal(4, grid.Rows.Count)
+            Assert.NotEqual("", CStr(grid.GetData(1, 5)))
+            Client.ClientProjectTests.form(gui).Close()
+        End Sub
+
+        <Fact>
         Public Sub UaSessionStaysInTheProjectWhenTheUaWindowCloses()
             invoke("msAddOPC_UA_Click", Nothing, EventArgs.Empty)
             Dim ua = mApp.ClientInstance.GetType().GetProperty("FormMain", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(mApp.ClientInstance)
