@@ -50,6 +50,8 @@ Friend Class frmVariabili
   Public Sub New(ByVal ma As LandadorApplication, ByVal areaMemoria As Modbus.MemoryArea, ByVal var As Variable, ByVal tipoOpc As OpcType)
     ' Chiamata richiesta da Progettazione Windows Form.
     InitializeComponent()
+    ' The designer's OleDb commands are unused; on Mono their Dispose throws, so a finalizer would end the program.
+    GC.SuppressFinalize(OleDbCommand1) : GC.SuppressFinalize(OleDbCommand2)
     mIsInitialized = True
     mLandadorApplication = ma
     mMemoryArea = areaMemoria
