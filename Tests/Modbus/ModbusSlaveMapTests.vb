@@ -30,7 +30,7 @@ Public Class ModbusSlaveMapTests
         End Function
     End Class
 
-    Private ReadOnly mSlave As New ModbusSlave With {.Name = "S1", .Port = freePort()}
+    Private ReadOnly mSlave As New ModbusSlave With {.Name = "S1", .Port = Gateway.DriverTests.FreePort()}
     Private ReadOnly mVar As New Variable With {.Name = "V1", .AddressBase1 = 3, .DataType = ModbusSlaveDataType._INT}
     Private ReadOnly mOpc As New OpcSide
     Private ReadOnly mMapping As Mapping.Mapping
@@ -46,14 +46,6 @@ Public Class ModbusSlaveMapTests
     Public Sub Dispose() Implements IDisposable.Dispose
         mSlave.Disconnect()
     End Sub
-
-    Private Shared Function freePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return p
-    End Function
 
     ''' <summary>Sends one request PDU for unit 1 and returns the response PDU.</summary>
     Private Function request(ParamArray pdu As Byte()) As Byte()

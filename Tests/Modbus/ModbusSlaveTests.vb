@@ -9,7 +9,7 @@ Imports Landador.Modbus
 Public Class ModbusSlaveTests
     Implements IDisposable
 
-    Private ReadOnly mSlave As New ModbusSlave With {.Name = "Test", .Port = freePort()}
+    Private ReadOnly mSlave As New ModbusSlave With {.Name = "Test", .Port = Gateway.DriverTests.FreePort()}
     Private ReadOnly mArea As New MemoryArea With {.Type = DataModel.HoldingRegister, .Length = 100}
 
     Public Sub New()
@@ -20,14 +20,6 @@ Public Class ModbusSlaveTests
     Public Sub Dispose() Implements IDisposable.Dispose
         mSlave.Disconnect()
     End Sub
-
-    Private Shared Function freePort() As Integer
-        Dim l As New TcpListener(IPAddress.Loopback, 0)
-        l.Start()
-        Dim p = CType(l.LocalEndpoint, IPEndPoint).Port
-        l.Stop()
-        Return p
-    End Function
 
     Private Function addVariable(address As Integer, type As ModbusSlaveDataType, Optional length As Integer = 0, Optional bit As Integer = -1) As Variable
         Dim v As New Variable With {.Name = mArea.Variables.Count.ToString, .AddressBase1 = CUShort(address), .DataType = type, .Length = length, .Bit = bit}
