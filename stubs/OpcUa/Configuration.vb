@@ -85,14 +85,6 @@ Namespace Opc.Ua
         Public Property StoreType As String
         Public Property StorePath As String
 
-        ''' <summary>StorePath with %CommonApplicationData% style folder names expanded.</summary>
-        Friend Function ExpandedPath() As String
-            Dim p As String = If(StorePath, String.Empty)
-            For Each f As Environment.SpecialFolder In {Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder.ApplicationData}
-                p = p.Replace("%" & f.ToString() & "%", Environment.GetFolderPath(f))
-            Next
-            Return Environment.ExpandEnvironmentVariables(p).Replace("\"c, Path.DirectorySeparatorChar)
-        End Function
     End Class
 
     Public Class CertificateTrustList
@@ -111,7 +103,7 @@ Namespace Opc.Ua
         ''' this thumbprint or subject name.</summary>
         Public Function Find(needPrivateKey As Boolean, Optional applicationUri As String = Nothing) As Task(Of X509Certificate2)
             If Certificate IsNot Nothing AndAlso (Certificate.HasPrivateKey OrElse Not needPrivateKey) Then Return Task.FromResult(Certificate)
-            Dim dir As String = New CertificateStoreIdentifier With {.StorePath = StorePath}.ExpandedPath()
+            Dim dir As String = Utils.ReplaceSpecialFolderNames(StorePath)
             If Directory.Exists(dir) Then
                 For Each f In Directory.GetFiles(dir, "*.*", SearchOption.AllDirectories)
                     Dim ext As String = Path.GetExtension(f).ToLowerInvariant()
@@ -219,6 +211,15 @@ Namespace Opc.Ua
 
     ''' <summary>Helpers of the stack. (Inside Landador.* code write Opc.Ua.Utils: a bare Utils is Landador.Utils.)</summary>
     Public NotInheritable Class Utils
+        ''' <summary>A path with %CommonApplicationData% style folder names and environment variables expanded.</summary>
+        Public Shared Function ReplaceSpecialFolderNames(input As String) As String
+            Dim p As String = If(input, String.Empty)
+            For Each f As Environment.SpecialFolder In {Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder.ApplicationData}
+                p = p.Replace("%" & f.ToString() & "%", Environment.GetFolderPath(f))
+            Next
+            Return Environment.ExpandEnvironmentVariables(p).Replace("\"c, Path.DirectorySeparatorChar)
+        End Function
+
         Public NotInheritable Class TraceMasks
             Public Const None As Integer = &H0
             Public Const [Error] As Integer = &H1
@@ -246,7 +247,7 @@ Namespace Opc.Ua
                 sTraceMasks = configuration.TraceMasks
                 sTraceFile = Nothing
                 If String.IsNullOrEmpty(configuration.OutputFilePath) Then Return
-                sTraceFile = New CertificateStoreIdentifier With {.StorePath = configuration.OutputFilePath}.ExpandedPath()
+                sTraceFile = Utils.ReplaceSpecialFolderNames(configuration.OutputFilePath)
                 Try
                     If configuration.DeleteOnLoad AndAlso File.Exists(sTraceFile) Then File.Delete(sTraceFile)
                 Catch ex As IOException

@@ -169,14 +169,10 @@ Public NotInheritable Class ApplicationInstance
     End Function
 
     ''' <summary>
-    ''' StorePath with %CommonApplicationData% style folders and environment variables expanded.
+    ''' The folder of the store, its special folder names expanded.
     ''' </summary>
     Private Shared Function storeDirectory(ByVal id As CertificateIdentifier) As String
-        Dim p As String = If(id.StorePath, String.Empty)
-        For Each f As Environment.SpecialFolder In {Environment.SpecialFolder.CommonApplicationData, Environment.SpecialFolder.LocalApplicationData, Environment.SpecialFolder.ApplicationData}
-            p = p.Replace("%" & f.ToString() & "%", Environment.GetFolderPath(f))
-        Next
-        Return Environment.ExpandEnvironmentVariables(p).Replace("\"c, Path.DirectorySeparatorChar)
+        Return Global.Opc.Ua.Utils.ReplaceSpecialFolderNames(id.StorePath)
     End Function
 
 End Class
