@@ -45,10 +45,10 @@ Namespace Gateway
             mServer.Dispose()
         End Sub
 
-        ''' <summary>Waits for the server to give the items their types, as 001's window leaves them.</summary>
+        ''' <summary>Waits for the server to give the items their types and first values, as 001's window leaves them.</summary>
         Private Sub waitTypes()
             Dim t = Now
-            Do While mServer.Groups(0).Items.Cast(Of OPCItem).Any(Function(i) i.CanonicalDataType = Runtime.InteropServices.VarEnum.VT_EMPTY) AndAlso (Now - t).TotalSeconds < 10
+            Do While mServer.Groups(0).Items.Cast(Of OPCItem).Any(Function(i) i.CanonicalDataType = Runtime.InteropServices.VarEnum.VT_EMPTY OrElse i.TimeStamp = Date.MinValue) AndAlso (Now - t).TotalSeconds < 10
                 Application.DoEvents()
             Loop
         End Sub
@@ -194,6 +194,16 @@ Namespace Gateway
             Dim n = Landador.Configurazione.App.Descrizione
             Assert.Equal(1, (mForm.msAiutoAbout.Text.Length - mForm.msAiutoAbout.Text.Replace(n, "").Length) \ n.Length)
             Assert.True(mForm.msStrumentiInglese.Checked)
+        End Sub
+
+        <Fact>
+        Public Sub VersionLabelKeepsItsTextAcrossALanguageSwitch()
+            Dim ver = mForm.slVer.Text
+            Assert.Equal(Landador.Configurazione.App.VersioneFormattata, ver)
+            invoke("setLanguage", Landador.Languages.EN)
+            Assert.Equal(ver, mForm.slVer.Text)
+            invoke("setLanguage", Landador.Languages.Italiano)
+            Assert.Equal(ver, mForm.slVer.Text)
         End Sub
 
         <Fact>
