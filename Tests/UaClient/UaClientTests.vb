@@ -170,6 +170,58 @@ Namespace UaClient
             Assert.Same(s, mClient.Project.Sessions("Linea2"))
         End Sub
 
+        <Fact>
+        Public Sub CancelOnTheSaveChangesPromptKeepsTheWindowAndTheProject()
+            Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "UaClientClose")
+            Dim c As New ClientInstance(IO.Path.Combine(dir, "c.log"), IO.Path.Combine(dir, "c.ini"), False)
+            Dim form = CType(GetType(ClientInstance).GetProperty("FormMain", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(c), Windows.Forms.Form)
+            Dim modified = GetType(ClientInstance).GetProperty("Modificato")
+            c.ShowForm()
+            modified.SetValue(c, True)
+            Dim project = c.Project
+            ' Cancel on the prompt, from inside its modal loop.
+            Dim t As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+                                       If f IsNot form AndAlso f.Modal Then f.DialogResult = Windows.Forms.DialogResult.Cancel
+                                   Next
+                               End Sub
+            t.Start()
+            Try
+                form.Close()
+                Assert.False(form.IsDisposed)
+                Assert.Same(project, c.Project)
+            Finally
+                t.Dispose()
+                modified.SetValue(c, False)
+                form.Close()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub DiscoveryWithNoServerShowsTheNoServerNode()
+            Using f As New Windows.Forms.Form, b As New Landador.OPCUA.Controls.BrowseNet
+                f.Controls.Add(b)
+                f.Show()
+                Const flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+                Dim tv = CType(b.GetType().GetProperty("tv", flags).GetValue(b), Windows.Forms.TreeView)
+                Dim manual = tv.Nodes(tv.Nodes.Count - 1)
+                tv.SelectedNode = manual
+                b.GetType().GetMethod("tv_DoubleClick", flags).Invoke(b, {tv, EventArgs.Empty})
+                b.GetType().GetMethod("tv_AfterLabelEdit", flags).Invoke(b, {tv, New Windows.Forms.NodeLabelEditEventArgs(manual, "nohost.invalid")})
+                Dim host = manual.Nodes(0)
+                host.Expand()
+                Dim noServer = CStr(GetType(ClientInstance).Assembly.GetType("Landador.Risorse.TestiLoc").GetProperty("NoServer", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing))
+                Dim sw = Stopwatch.StartNew()
+                Do Until host.Nodes.Count = 1 AndAlso host.Nodes(0).Text = noServer OrElse sw.ElapsedMilliseconds > 15000
+                    Windows.Forms.Application.DoEvents()
+                    Thread.Sleep(20)
+                Loop
+                Assert.Equal(noServer, host.Nodes(0).Text)
+                Assert.Equal(1, host.Nodes.Count)
+            End Using
+        End Sub
+
     End Class
 
 End Namespace

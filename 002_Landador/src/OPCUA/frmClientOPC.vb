@@ -406,7 +406,10 @@ Namespace OPCUA
 
         '------------------------------------------------------------------------------
         Private Sub FormMain_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles mFormMain.FormClosing
-            ' Settings are saved on every close, before any standalone teardown.
+            ' A close cancelled on the "save changes?" prompt keeps the form and the project; library
+            ' mode cancels the close to hide the form and still saves the settings.
+            If e.Cancel AndAlso Not mIsLib Then Return
+            ' Settings are saved on every other close, before any standalone teardown.
             With mSetting
                 .SettingsLog = Logger.Impostazioni
                 .SettingsFinestra = FormMain.Impostazioni

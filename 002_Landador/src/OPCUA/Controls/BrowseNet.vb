@@ -511,6 +511,9 @@ Namespace OPCUA.Controls
                     Next
                 End If
 
+                ' No server was added: the searching node gives way to the "no server" node.
+                If mustClear Then myServerNode.Nodes.Clear()
+
                 ' add fake node.
                 If myServerNode.Nodes.Count = 0 Then
                     Dim myInfo2 As New BrowserNode(Risorse.TestiLoc.NoServer, Icona.Info, Icona.Info)
