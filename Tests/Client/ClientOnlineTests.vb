@@ -184,10 +184,11 @@ Namespace Client
         <Fact>
         Public Sub GroupRefresh_SendsEveryItemAgain()
             Dim group As OPCGroup = addDAItems()
-            Thread.Sleep(500)
-            Application.DoEvents()
             Dim changes As New List(Of String)
             AddHandler group.DataChange, Sub(s, e) changes.AddRange(e.OPCItems.Select(Function(i) i.ItemID))
+            ' Memory.Boolean changes only when written: after its first report, only a refresh sends it again.
+            Assert.True(waitFor(Function() changes.Contains("Memory.Boolean")))
+            changes.Clear()
             menu("cmsTVRefresh").PerformClick()
             Assert.True(waitFor(Function() changes.Contains("Memory.Boolean")))
         End Sub
@@ -223,13 +224,12 @@ Namespace Client
                 CType(dialog.Controls.Find("chkTrackingEvents", True)(0), CheckBox).Checked = False
                 CType(prop(dialog, "NavigationBar"), Controlli.NavigationBar).btnOK.PerformClick()
             End Using
+            Dim arrived As New List(Of EventNotification)
+            AddHandler subscription.EventChanged, Sub(s, e) arrived.AddRange(e.Notifications)
             [select](node)
-            Thread.Sleep(300)
-            Application.DoEvents()
-            subscription.Notifications.Clear()
             Dim events As C1FlexGrid = grid("grdEventi")
-            Assert.True(waitFor(Function() events.Rows.Count - events.Rows.Fixed >= 3))
-            Assert.All(subscription.Notifications, Sub(n) Assert.Equal(EventType.Condition, subscription.Parent.Categories(n.CategoryID).EventType))
+            Assert.True(waitFor(Function() arrived.Count >= 3 AndAlso events.Rows.Count - events.Rows.Fixed >= 3))
+            Assert.All(arrived, Sub(n) Assert.Equal(EventType.Condition, subscription.Parent.Categories(n.CategoryID).EventType))
             events.Row = events.Rows.Fixed
             menu("cmsEventiAECancellaTutti").PerformClick()
             Assert.Equal(events.Rows.Fixed, events.Rows.Count)

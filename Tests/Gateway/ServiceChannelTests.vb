@@ -153,7 +153,7 @@ Namespace Gateway
             End Using
             Dim service As New Service(app)
             service.Start()
-            Assert.True(DriverTests.WaitFor(Function() app.DriverAvviato AndAlso DriverTests.ReadHolding(port, 0, 2).SequenceEqual({0, 4321})))
+            Assert.True(DriverTests.WaitFor(Function() app.ApplicationIsStarted AndAlso DriverTests.ReadHolding(port, 0, 2).SequenceEqual({0, 4321})))
 
             service.Halt()
             Assert.False(app.DriverAvviato)
