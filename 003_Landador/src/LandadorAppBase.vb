@@ -235,8 +235,9 @@ Friend MustInherit Class LandadorAppBase
     Friend Sub InitService(ByVal isSoftwareLicense As Boolean, ByVal isHardwareLicense As Boolean)
         mServiceSetting = ServiceSettings.RestoreOrEmpty(FileServiceSetting)
         mServiceLogger = New McLog.Log("Opc2ModbusService", FileLogService, Nothing) With {.Impostazioni = mServiceSetting.SettingsServiceLog}
-        mSetting = Settings.RestoreOrEmpty(FileImpostazioni)
+        ' The service's language is applied before the window's settings are read, so they keep their own.
         applyLanguage(mServiceSetting.Language)
+        mSetting = Settings.RestoreOrEmpty(FileImpostazioni)
         msLogger = New McLog.Log(Configurazione.App.Descrizione, Configurazione.App.FileLog, Nothing) With {
             .Impostazioni = mSetting.SettingsLog,
             .DateTimeFormat = mSetting.DateTimeFormat.DateTimeMs

@@ -188,6 +188,15 @@ Namespace Gateway
         End Sub
 
         <Fact>
+        Public Sub MappingWindowShowsACoilAreaAs0x()
+            Using f As New frmMapping(mApp, CType(mForm.TV.Nodes(0), ModbusUI.NodoSlave), CType(mForm.TV.Nodes(0).Nodes(0), ModbusUI.NodoMemoryArea))
+                f.Show(mForm)
+                Assert.Equal("0x00001", CStr(f.grd.GetData(1, 0)))
+                f.Close()
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ChoosingTheSameLanguageKeepsOneAppNameInAbout()
             invoke("setLanguage", Landador.Languages.EN)
             invoke("setLanguage", Landador.Languages.EN)

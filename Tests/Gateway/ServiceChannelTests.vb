@@ -133,6 +133,28 @@ Namespace Gateway
             End Try
         End Sub
 
+        ''' <summary>The service's language stays in its own settings: the window's keep theirs.</summary>
+        <Fact>
+        Public Sub ServiceLanguageLeavesTheWindowsSettings()
+            Dim app As LandadorApplication = modMain.LandadorApplication
+            Dim serviceFile = Configurazione.App.CartellaImpostazioni & Configurazione.App.Assembly & ".Service.ini"
+            Dim window = Settings.RestoreOrEmpty(app.FileImpostazioni)
+            window.Language = Languages.Italiano
+            window.Save(app.FileImpostazioni)
+            Dim service = ServiceSettings.RestoreOrEmpty(serviceFile)
+            service.Language = Languages.English
+            service.Save(serviceFile)
+            Try
+                app.InitService(True, True)
+                app.SaveApplicationSetting()
+                Assert.Equal(Languages.Italiano, Settings.RestoreOrEmpty(app.FileImpostazioni).Language)
+            Finally
+                service.Language = Languages.Italiano
+                service.Save(serviceFile)
+                Utils.CultureManager.ApplicationUICulture = New Globalization.CultureInfo("it-IT")
+            End Try
+        End Sub
+
         ''' <summary>
         ''' The service started with settings naming a project runs its driver, so a Modbus master
         ''' reads the DA stand-in's value; stopping it stops the driver, saves the settings and logs

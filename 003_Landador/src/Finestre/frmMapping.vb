@@ -203,9 +203,9 @@ Partial Friend Class frmMapping
                 Case Modbus.DataModel.InputRegister
                     prefix = "3x"
                 Case Modbus.DataModel.Coils
-                    prefix = "1x"
-                Case Modbus.DataModel.DiscreteInput
                     prefix = "0x"
+                Case Modbus.DataModel.DiscreteInput
+                    prefix = "1x"
             End Select
             .SetData(0, 0, Landador.Risorse.TestiComuni.Indirizzo)
             Dim i As Integer
