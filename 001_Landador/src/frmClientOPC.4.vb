@@ -205,6 +205,9 @@ Partial Friend Class frmClientOPC
                     ns.Remove()
 
                     tvConnessioni.EndUpdate()
+
+                    mRefreshGridEnabled = True
+
                     ns = Nothing
 
                 Case TipoNodo.ServerDA

@@ -236,6 +236,17 @@ Namespace Client
         End Sub
 
         <Fact>
+        Public Sub ItemGrid_StillRefreshes_AfterAnAESubscriptionIsDeleted()
+            addDAItems()
+            Dim subscription As TreeNode = addServer("Landador.SimulationAE.1", ServerType.Alarm_Condition).Nodes(0)
+            [select](tree.Nodes(0).Nodes(0))
+            Assert.True(CBool(mForm.GetType.GetMethod("elimina", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mForm, {subscription})))
+            Dim reset As Boolean
+            AddHandler CType(prop(mForm, "bsListGridItem"), BindingSource).ListChanged, Sub(s, e) reset = reset OrElse e.ListChangedType = ComponentModel.ListChangedType.Reset
+            Assert.True(waitFor(Function() reset))
+        End Sub
+
+        <Fact>
         Public Sub ConditionAcknowledgedFromItsMenu_IsAcknowledgedAfterRefresh()
             [select](addServer("Landador.SimulationAE.1", ServerType.Alarm_Condition).Nodes(0))
             Dim conditions As C1FlexGrid = grid("grdConditions")
