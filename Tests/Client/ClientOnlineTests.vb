@@ -111,6 +111,20 @@ Namespace Client
         End Sub
 
         <Fact>
+        Public Sub NetworkBranch_ShowsThisMachinesNeighbourhoodWithoutError()
+            Dim tv = CType(prop(prop(mForm, "NetBrowse"), "tv"), TreeView)
+            Dim n As TreeNode = tv.Nodes(1)
+            ' Down the network, the workgroup, this computer and its AE servers, as far as this machine has them.
+            Do
+                n.Expand()
+                Assert.DoesNotContain(n.Nodes.Cast(Of TreeNode), Function(c) c.GetType Is GetType(TreeNode))
+                If n.Nodes.Count = 0 Then Exit Do
+                n = n.Nodes(n.Nodes.Count - 1)
+            Loop
+            If n.Level > 0 Then Assert.Equal("Landador.SimulationAE.1", CObj(n).Server.ProgID)
+        End Sub
+
+        <Fact>
         Public Sub BrowsedDAServer_IsConnectedWithAStartedGroup()
             Dim node As TreeNode = addServer("Landador.SimulationDA.1", ServerType.Data_Access_2_0)
             Dim server As OPCServerDA = CType(CObj(node).Server, OPCServerDA)

@@ -1,8 +1,6 @@
-' Stand-in for the Windows network neighbourhood (mpr.dll WNetOpenEnum/WNetEnumResource), which 005's
-' Landador.Network.NetResource enumerates and which does not exist here. It answers for this machine only:
-' the root holds one network when the machine belongs to a workgroup (Samba's "workgroup =" setting) or a
-' DNS domain, that network holds the workgroup, and the workgroup holds this computer. With neither, the
-' root has no children.
+' Stand-in for the Landador.Network.NetResource class of the network neighbourhood, whose nodes the
+' stand-in of the Windows network neighbourhood (stubs/Network, NetNeighbourhood) gives: a network, the
+' workgroup of this machine and this computer.
 
 Namespace Network
 
@@ -29,15 +27,7 @@ Namespace Network
         Public ReadOnly Property Children As List(Of NetResource)
             Get
                 If mChildren Is Nothing Then
-                    mChildren = New List(Of NetResource)
-                    Dim workgroup As String = workgroupName()
-                    If workgroup IsNot Nothing Then
-                        Select Case mLevel
-                            Case 0 : mChildren.Add(New NetResource("Network", 1))
-                            Case 1 : mChildren.Add(New NetResource(workgroup, 2))
-                            Case 2 : mChildren.Add(New NetResource("\\" & Net.Dns.GetHostName(), 3))
-                        End Select
-                    End If
+                    mChildren = NetNeighbourhood.Children(mLevel).Select(Function(name) New NetResource(name, mLevel + 1)).ToList()
                 End If
                 Return mChildren
             End Get
@@ -50,26 +40,6 @@ Namespace Network
                 Return mRemoteName.Substring(mRemoteName.LastIndexOf("\"c) + 1)
             End Get
         End Property
-
-        ''' <summary>The Samba workgroup of this machine, else its DNS domain; Nothing when it has neither.</summary>
-        Private Shared Function workgroupName() As String
-            Try
-                Const smbConf As String = "/etc/samba/smb.conf"
-                If IO.File.Exists(smbConf) Then
-                    For Each line As String In IO.File.ReadAllLines(smbConf)
-                        Dim l As String = line.Trim()
-                        If l.StartsWith("workgroup", StringComparison.OrdinalIgnoreCase) AndAlso l.Contains("=") Then
-                            Dim name As String = l.Substring(l.IndexOf("="c) + 1).Trim()
-                            If name.Length > 0 Then Return name
-                        End If
-                    Next
-                End If
-                Dim domain As String = Net.NetworkInformation.IPGlobalProperties.GetIPGlobalProperties().DomainName
-                If Not String.IsNullOrWhiteSpace(domain) AndAlso domain <> "(none)" Then Return domain
-            Catch ex As Exception
-            End Try
-            Return Nothing
-        End Function
 
     End Class
 

@@ -122,6 +122,10 @@ Friend Class NetResource
     ''' </summary>
     Private mvAmRoot As Boolean
     Private mvAmPrinter As Boolean
+    ''' <summary>
+    ''' Display types of the stand-in's resources by depth: networks, workgroups, computers.
+    ''' </summary>
+    Private Shared ReadOnly sLevels() As RESOURCE_DISPLAYTYPE = {RESOURCE_DISPLAYTYPE.NETWORK, RESOURCE_DISPLAYTYPE.DOMAIN, RESOURCE_DISPLAYTYPE.SERVER}
 
     ''' <summary>
     ''' Called by the Children property.  Worker method to get the children
@@ -159,8 +163,17 @@ Friend Class NetResource
                 ' again.
                 Return
             End If
+        Catch excep As DllNotFoundException
+            ' mpr.dll is Windows' own: elsewhere the stand-in of the network neighbourhood answers
+            ' for this machine (a network, the workgroup, this computer), with no printers.
+            Dim level As Integer = If(mvAmRoot, 0, Array.IndexOf(sLevels, mvNetRes.dwDisplayType) + 1)
+            For Each name As String In If(printer, New String() {}, NetNeighbourhood.Children(level))
+                mvChildren.Add(New NetResource With {.mvAmRoot = False, .mvNetRes = New NET_RESOURCE With {.lpRemoteName = name, .dwDisplayType = sLevels(level)}})
+            Next
+            If printer Then mvGotPrinters = True Else mvGotChildren = True
+            Return
         Catch excep As Exception
-            MsgBox(excep)
+            MsgBox(excep.Message)
         End Try
 
         ' Allocate 16k, same as Explorer seems to, and let's see
