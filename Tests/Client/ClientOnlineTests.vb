@@ -56,7 +56,7 @@ Namespace Client
         End Function
 
         ''' <summary>Pumps the form's messages until the condition holds or 10 s pass.</summary>
-        Private Shared Function waitFor(condition As Func(Of Boolean)) As Boolean
+        Friend Shared Function waitFor(condition As Func(Of Boolean)) As Boolean
             Dim deadline As Date = Date.Now.AddSeconds(10)
             Do Until condition() OrElse Date.Now > deadline
                 Application.DoEvents()

@@ -212,11 +212,7 @@ Namespace UaClient
                 Dim host = manual.Nodes(0)
                 host.Expand()
                 Dim noServer = CStr(GetType(ClientInstance).Assembly.GetType("Landador.Risorse.TestiLoc").GetProperty("NoServer", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing))
-                Dim sw = Stopwatch.StartNew()
-                Do Until host.Nodes.Count = 1 AndAlso host.Nodes(0).Text = noServer OrElse sw.ElapsedMilliseconds > 15000
-                    Windows.Forms.Application.DoEvents()
-                    Thread.Sleep(20)
-                Loop
+                Client.ClientOnlineTests.waitFor(Function() host.Nodes.Count = 1 AndAlso host.Nodes(0).Text = noServer)
                 Assert.Equal(noServer, host.Nodes(0).Text)
                 Assert.Equal(1, host.Nodes.Count)
             End Using
