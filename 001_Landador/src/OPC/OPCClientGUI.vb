@@ -242,11 +242,14 @@ Namespace OPC
 
       ' Creazione del log
       mLogger = New Log("OPC Client Log", logFileName, mFormMain.ctlLogger)
+      mFormMain.ctlLogger.Log = mLogger
 
       ' Impostazioni
       If mSetting.SettingsLog IsNot Nothing Then
         mLogger.Impostazioni = mSetting.SettingsLog
       End If
+      mLogger.OrderInverted = True
+      mLogger.DateTimeFormat = mSetting.DateTimeFormat.DateTimeMs
       mIsLib = True
 
       ' Utilizzo della collection passata
