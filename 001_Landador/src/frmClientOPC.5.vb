@@ -56,7 +56,7 @@ Partial Class frmClientOPC
 
     ''' <summary>
     ''' The handlers call this first. Once there is no client GUI or main form, it detaches
-    ''' ConnectedChanged, Error and Log and returns False, so a server that outlives the window
+    ''' ConnectedChanged, Error, Log and ShutdownRequested and returns False, so a server that outlives the window
     ''' stops updating it.
     ''' </summary>
     Private Function checkGUI() As Boolean
@@ -64,6 +64,7 @@ Partial Class frmClientOPC
         RemoveHandler mServer.ConnectedChanged, AddressOf mServer_ConnectedChanged
         RemoveHandler mServer.Error, AddressOf mServer_Error
         RemoveHandler mServer.Log, AddressOf mServer_Log
+        RemoveHandler mServer.ShutdownRequested, AddressOf mServer_ShutdownRequested
         Return False
       Else
         Return True
@@ -185,6 +186,8 @@ Partial Class frmClientOPC
       ' Items sit under server > group > item, so the server node is two levels up. For a group it
       ' is the direct parent.
       Case TipoNodo.Item
+        ctlBrowseDA.Visible = True
+        ctlBrowseAE.Visible = False
         ctlBrowseDA.UpdateOPCServerList(CType(node.Parent.Parent, NodoServerDA).Server, True)
 
     End Select
