@@ -129,7 +129,7 @@ Friend Class frmPropItem
                         lvProp.Items.Add(lvi)
                     Next
                 Catch ex As Exception
-                    Debugger.Break()
+                    mOPCClient.Logger.WriteError(ex.Message, True)
                 End Try
 
                 ' While connected, the ID and access path are shown but cannot be changed.
@@ -171,7 +171,7 @@ Friend Class frmPropItem
                         mOPCClient.Logger.WriteError(ex.Message, True)
                     End Try
                     'appenna fatta l'operazione aggiorno anche sul nodo del client
-                    mNi.Text = txtItemID.Text
+                    mNi.Text = .ItemID
                 End If
                 ' SelectedValue holds the Short from the ID column, so both sides are compared as
                 ' numbers.
