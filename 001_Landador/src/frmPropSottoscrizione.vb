@@ -90,6 +90,7 @@ Friend Class frmPropSottoscrizione
             If .Filters.Categories Is Nothing OrElse .Filters.Categories.Length = 0 Then
                 Me.addCategories()
             Else
+                Me.mCategories.Clear()
                 For i = 0 To .Filters.Categories.Length - 1
                     Dim ID As Integer = .Filters.Categories(i)
                     If Me.isIdInAvailableCategories(ID) = True Then
