@@ -16,6 +16,7 @@ Module modMain
             Dim applicazione As My.MyApp = New My.MyApp()
             applicazione.Run(Environment.GetCommandLineArgs())
         Catch ex As Exception
+            If mOPCClientGUI Is Nothing Then Throw
             OPCClientGUI.Logger.WriteException(ex.ToString(), True)
         End Try
     End Sub
