@@ -48,6 +48,7 @@ Friend Class frmCallMethod
       bsOutputArgument.DataSource = mOutputArguments
 
       ShowDialog()
+      If mSession IsNot Nothing Then RemoveHandler mSession.SessionClosing, AddressOf Session_Closing
       BringToFront()
    End Sub
 
@@ -72,12 +73,12 @@ Friend Class frmCallMethod
       ' OutputArguments browse name.
       Dim argumentsNode = TryCast(mSession.NodeCache.Find(mMethodId, ReferenceTypeIds.HasProperty, False, True, browseName), VariableNode)
 
+      ' Clearing first keeps a repeated Show from duplicating rows.
+      arguments.Clear()
+
       If argumentsNode Is Nothing Then
          result = False
       Else
-         ' Clearing first keeps a repeated Show from duplicating rows.
-         arguments.Clear()
-
          ' read the arguments.
          Dim argumentsValue As ExtensionObject() = TryCast(mSession.ReadValue(argumentsNode.NodeId).Value, ExtensionObject())
 
@@ -168,9 +169,9 @@ Friend Class frmCallMethod
          ' Outputs are matched to definitions by position. The loop stops once the server's
          ' returned outputs run out.
          For Each arg In mOutputArguments
+             If ii = results(0).OutputArguments.Count Then Exit For
              arg.Value = results(0).OutputArguments(ii)
              ii += 1
-             If ii = results(0).OutputArguments.Count Then Exit For
          Next
          ' The values were assigned straight onto the bound Argument objects, so the grid needs a
          ' reset to show them.
@@ -245,6 +246,7 @@ Friend Class frmCallMethod
       ' A Nothing result leaves the current value unchanged.
       If newValue IsNot Nothing Then
          arg.Value = newValue
+         bsInputArgument.ResetBindings(False)
       End If
    End Sub
 
