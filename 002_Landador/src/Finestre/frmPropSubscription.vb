@@ -159,12 +159,12 @@ Friend Class frmPropSubscription
         CType(txtLifetimeCount, NumericUpDown).Minimum = CType(txtKeepAliveCount, NumericUpDown).UIntegerValue * 3
 
         ' Ticks are 100 ns, so 10000 ticks make one millisecond. The interval in ms times the
-        ' count gives the timeout, e.g. 1000 ms × 10 = 10000 ms, shown as 00:00:10.000.
+        ' count gives the timeout, e.g. 1000 ms × 10 = 10000 ms, shown as 0.00:00:10.000.
         Dim ts As New TimeSpan(10000 * CType(txtPublishingInterval, NumericUpDown).IntegerValue * CType(txtKeepAliveCount, NumericUpDown).UIntegerValue)
-        lblKeepAliveCountMs.Text = ts.ToString("hh\:mm\:ss\.fff")
+        lblKeepAliveCountMs.Text = ts.ToString("d\.hh\:mm\:ss\.fff")
 
         ts = New TimeSpan(10000 * CType(txtPublishingInterval, NumericUpDown).IntegerValue * CType(txtLifetimeCount, NumericUpDown).UIntegerValue)
-        lblLifetimeCountMs.Text = ts.ToString("hh\:mm\:ss\.fff")
+        lblLifetimeCountMs.Text = ts.ToString("d\.hh\:mm\:ss\.fff")
         modifica(True)
     End Sub
 
