@@ -671,6 +671,7 @@ Public Class BrowseUA
 
         mAttributeInfoList.Clear()
         grdAtt.BeginUpdate()
+        Try
         For ii As Int32 = 0 To values.Count - 1
 
             ' skip attributes which are not supported.
@@ -734,7 +735,9 @@ Public Class BrowseUA
         ' Properties are appended after the attributes, so the grid shows all attributes first,
         ' then all properties.
         createTree()
-        grdAtt.EndUpdate()
+        Finally
+            grdAtt.EndUpdate()
+        End Try
     End Sub
 
     Private Sub readProperties(idNodo As NodeId)
@@ -1006,12 +1009,12 @@ Public Class BrowseUA
                 ' "Int32", the row shows "Int32[3]" for three elements, and the type reads "Array
                 ' of Int32".
                 nomeSubTipo = nomeTipo.RemoveRight(2)
-                stringValue = nomeSubTipo & "[{0}]".FormatWith(DirectCast(valore, Array).Length)
+                stringValue = nomeSubTipo & "[{0}]".FormatWith(If(valore Is Nothing, 0, DirectCast(valore, Array).Length))
                 nomeTipo = "Array of " & nomeSubTipo
             End If
             Dim ai As New AttributeInfo() With {.Name = name, .StringValue = stringValue, .StringType = nomeTipo, .Level = level, .AttributeValue = valore, .Selezionabile = selezionabile}
             mAttributeInfoList.Add(ai)
-            If prop.PropertyType.IsArray Then
+            If prop.PropertyType.IsArray AndAlso valore IsNot Nothing Then
                 Dim elements As Array = DirectCast(valore, Array)
                 ' Elements go one level below the array row and their fields two levels below.
                 ' Structured (IEncodeable) elements are not selectable themselves, only their
