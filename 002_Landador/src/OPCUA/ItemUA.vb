@@ -424,6 +424,8 @@ Public Class ItemUA
                 objsub.ApplyChanges()
             Catch ex As Exception
                 loggerWrite(ex.ToString, TipoLog.Errore)
+                Me.Disconnect()
+                Return
             End Try
 
             ' A bad status after applying changes counts as failure. Disconnect then removes the
