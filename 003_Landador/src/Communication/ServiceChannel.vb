@@ -72,7 +72,9 @@ Namespace Communication
       ' calling Disconnect is still removed from the list.
       mContextChannel = OperationContext.Current.Channel
 
-      msServiceChannels.Add(Me)
+      SyncLock msServiceChannels
+        msServiceChannels.Add(Me)
+      End SyncLock
 
       LandadorApplication.ServiceLogger.WriteInfo(RSC.ConnectEnd.FormatWith(mContextChannel.SessionId), True)
     End Sub
@@ -141,7 +143,7 @@ Namespace Communication
 
     Public Sub SetAppSettings(ByVal impLog As McLog.ImpostazioniLog) Implements IServiceChannel.SetAppSettings
       LandadorApplication.ServiceLogger.WriteInfo(RSC.SetAppSettings.FormatWith(mContextChannel.SessionId), True)
-      Logger.Impostazioni = impLog
+      If Logger IsNot Nothing Then Logger.Impostazioni = impLog
       LandadorApplication.SaveApplicationSetting()
     End Sub
 
@@ -152,7 +154,9 @@ Namespace Communication
       ' WithEvents field also unhooks the channel events, so a later Closed does not run this
       ' method a second time.
       mContextChannel = Nothing
-      msServiceChannels.Remove(Me)
+      SyncLock msServiceChannels
+        msServiceChannels.Remove(Me)
+      End SyncLock
       mCallback = Nothing
     End Sub
 
