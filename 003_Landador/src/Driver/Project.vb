@@ -476,6 +476,8 @@ Public Class Project
 	Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
 		If Not Me.disposedValue Then
 			If disposing Then
+				mTimerOPC.Stop()
+				mTimerOPC.Dispose()
 			End If
 		End If
 		Me.disposedValue = True
@@ -526,6 +528,10 @@ Public Class Project
 			If Not server.Connected Then
 				' Handlers are attached before Connect so that the connection change raised during
 				' Connect is logged.
+				RemoveHandler server.ConnectedChanged, AddressOf Me.mServer_ConnectedChanged
+				RemoveHandler server.Error, AddressOf Me.mServer_Error
+				RemoveHandler server.ShutdownRequested, AddressOf Me.mServer_ShutdownRequested
+				RemoveHandler server.Log, AddressOf Me.mServer_Log
 				AddHandler server.ConnectedChanged, AddressOf Me.mServer_ConnectedChanged
 				AddHandler server.Error, AddressOf Me.mServer_Error
 				AddHandler server.ShutdownRequested, AddressOf Me.mServer_ShutdownRequested
@@ -544,11 +550,15 @@ Public Class Project
 			Next
 		Catch ex As Exception
 			Me.showOPCError(server.ToString, ex)
+			Me.checkTimerOPC()
 		End Try
 	End Sub
 	Private Sub connectOPCServerAE(server As [OPC].AE.OPCServerAE)
 		Try
 			If Not server.Connected Then
+				RemoveHandler server.ConnectedChanged, AddressOf Me.mServer_ConnectedChanged
+				RemoveHandler server.Error, AddressOf Me.mServer_Error
+				RemoveHandler server.ShutdownRequested, AddressOf Me.mServer_ShutdownRequested
 				AddHandler server.ConnectedChanged, AddressOf Me.mServer_ConnectedChanged
 				AddHandler server.Error, AddressOf Me.mServer_Error
 				AddHandler server.ShutdownRequested, AddressOf Me.mServer_ShutdownRequested
@@ -574,6 +584,7 @@ Public Class Project
 			Next
 		Catch ex As Exception
 			Me.showOPCError(server.ToString, ex)
+			Me.checkTimerOPC()
 		End Try
 	End Sub
 
@@ -756,12 +767,12 @@ Public Class Project
 	''' thread.
 	''' </summary>
 	Private Sub mTimerOPC_Elapsed(ByVal sender As Object, ByVal e As Timers.ElapsedEventArgs) Handles mTimerOPC.Elapsed
+		' This Stop runs before ConnectAll, so a start that checkTimerOPC makes while ConnectAll
+		' runs schedules the next one-minute wait.
+		Me.mTimerOPC.Stop()
 		If modMain.LandadorApplication.DriverAvviato Then
 			Me.ConnectAll()
 		End If
-		' This Stop also cancels any start that checkTimerOPC made while ConnectAll ran. The next
-		' Disconnected or Error event starts the one-minute wait again.
-		Me.mTimerOPC.Stop()
 	End Sub
 
 #End Region
