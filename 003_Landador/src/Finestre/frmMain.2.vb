@@ -130,8 +130,9 @@ Partial Friend Class frmMain
     End Sub
 
     Private Sub msStrumentiOpzioni_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles msStrumentiOpzioni.Click
-        Dim f As New frmOpzioni(mLandadorApplication)
-        f.ShowDialog(Me)
+        Using f As New frmOpzioni(mLandadorApplication)
+            f.ShowDialog(Me)
+        End Using
 
         ' The format is refreshed whatever the dialog returns.
         updateDateTimeFormat()
