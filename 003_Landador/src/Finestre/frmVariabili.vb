@@ -390,6 +390,7 @@ Friend Class frmVariabili
     End If
     If cmbCondition.SelectedIndex = -1 Then
       mCondition = Nothing
+      lblTipoDato.Text = String.Empty
       bsSubconditionName.DataSource = Nothing
       cmbSubcondition.SelectedIndex = -1
       cmbSubcondition_SelectedIndexChanged(Nothing, Nothing)
@@ -510,6 +511,7 @@ Friend Class frmVariabili
     ElseIf mOpcType = OpcType.DA Then
       If mOPCItem Is Nothing Then
         lblTipoDatoOPC.Text = String.Empty
+        lblTipoDato.Text = String.Empty
       Else
         Dim conProp As ConnectedProperties = CType(cmbProperty.SelectedIndex, ConnectedProperties)
         Dim varType As VarEnum = SharedFunctions.DAConnectedPropertiesToVarEnum(mOPCItem, conProp)
@@ -536,6 +538,7 @@ Friend Class frmVariabili
     Else
       If mOPCItemUA Is Nothing Then
         lblTipoDatoOPC.Text = String.Empty
+        lblTipoDato.Text = String.Empty
       Else
         Dim conProp As ConnectedProperties = CType(cmbProperty.SelectedIndex, ConnectedProperties)
         Dim ti As Global.Opc.Ua.TypeInfo = SharedFunctions.UAConnectedPropertiesToTypeInfo(mOPCItemUA, conProp)
@@ -581,9 +584,14 @@ Friend Class frmVariabili
     ' This row is the source of the address range and of the Bit flag used by checkBit.
     mTipoDato = ModbusUIConfig.Config.Definition.TipoDati.FindByIDTipoDatiIDAreaIDTipoPLC(tipoDato, mArea, 0)
 
-    ' Assumes tipoDato is in mTabellaTipoDati. The DA and UA item lists are filtered against it,
-    ' but the AE path is not.
+    ' The DA and UA item lists are filtered against mTabellaTipoDati, but the AE path is not: a
+    ' type missing from it clears the label, so the form is not valid.
     Dim td As Risorse.TabDS.ID_NomeRow = mTabellaTipoDati.FindByID(tipoDato)
+    If td Is Nothing Then
+      lblTipoDato.Text = String.Empty
+      modifica(True)
+      Return
+    End If
     lblTipoDato.Text = td.Nome
     mTipoDatoModbus = td.ID
 
@@ -712,6 +720,7 @@ Friend Class frmVariabili
       .Name = SharedFunctions.GetVarName(mMemoryArea)
       .AddressBase1 = mVariabile.AddressBase1
       .Bit = mVariabile.Bit
+      .Length = mVariabile.Length
 
       .DataType = mVariabile.DataType
       ' A bit variable advances one bit and wraps from bit 15 to bit 0 of the next register, e.g.
