@@ -69,16 +69,16 @@ Friend Class LandadorService
     MyBase.OnShutdown()
     With mLandadorApplication.ServiceLogger
       .WriteInfo(RSC.ServiceStopped2.FormatWith(Me.ServiceName), True)
-      .Dispose()
     End With
+    OnStop()
   End Sub
 
 #Region " Costruttore "
   Public Sub New(ByVal ma As LandadorApplication)
     MyBase.New()
     AutoLog = False
-    ' With CanShutdown set, system shutdown calls OnShutdown instead of OnStop. That path only
-    ' logs and closes the logger.
+    ' With CanShutdown set, system shutdown calls OnShutdown instead of OnStop. That path
+    ' logs and then runs the same stop routine.
     CanShutdown = True
     ' This must match ServiceName in ProjectInstaller, so the installed service and the running
     ' instance have the same name.
