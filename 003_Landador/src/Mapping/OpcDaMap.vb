@@ -160,12 +160,13 @@ Public Class OpcDaMap
         If IsWritable Then
             If mItem IsNot Nothing Then
                 ' Set before AsyncWrite so that the update caused by this write is not mirrored
-                ' back. It stays set if AsyncWrite throws, so the next update is skipped.
+                ' back. It is cleared again if AsyncWrite throws.
                 mNoUpdate = True
                 LandadorApplication.Logger.WriteTrace(TestiLoc.ScritturaVariabileOPC.FormatWith(mItem.ItemID, Converter.AllToString(o)), True)
                 Try
                     mItem.AsyncWrite(o)
                 Catch ex As Exception
+                    mNoUpdate = False
                     LandadorApplication.Logger.WriteError(ex.ToString, True)
                 End Try
             End If
@@ -185,7 +186,7 @@ Public Class OpcDaMap
             ' them.
             Select Case mConnectedProperty
                 Case ConnectedProperties.Value
-                    Return mItem.AccessRights > 1
+                    Return mItem IsNot Nothing AndAlso mItem.AccessRights > 1
                 Case Else
                     Return False
             End Select
