@@ -178,6 +178,7 @@ Public Class OpcUaMap
                 Try
                     mItem.Write(o)
                 Catch ex As Exception
+                    mNoUpdate = False
                     LandadorApplication.Logger.WriteError(ex.ToString, True)
                 End Try
             End If
