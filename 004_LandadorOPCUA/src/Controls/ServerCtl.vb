@@ -25,8 +25,10 @@ Partial Public Class ServerCtl
         Set(value As Color)
             MyBase.BackColor = value
             Dim c As Color = Landador.Controlli.Drawing.Colors.DarkColor(value, 15)
-            grdSession.Styles.EmptyArea.BackColor = SystemColors.Window
-            grdSubscription.Styles.EmptyArea.BackColor = SystemColors.Window
+            If value = SystemColors.Control Then
+                grdSession.Styles.EmptyArea.BackColor = SystemColors.Window
+                grdSubscription.Styles.EmptyArea.BackColor = SystemColors.Window
+            End If
         End Set
     End Property
 
@@ -65,6 +67,11 @@ Partial Public Class ServerCtl
         bsSubscription.ResetBindings(False)
     End Sub
 
+
+    Private Sub ServerCtl_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        mSessionManager = Nothing
+        mSubscriptionManager = Nothing
+    End Sub
 
     Private Sub btnToClipboard_Click(sender As Object, e As EventArgs) Handles btnToClipboard.Click
         ' In a DropDownList, Text is the selected URL, or an empty string when there are no
