@@ -119,11 +119,13 @@ Public Class LandadorServer
                 anonymousWritingIsDisallowed = True
             End If
             If context.UserIdentity.TokenType = UserTokenType.UserName Then
+                SyncLock mLock
                 If mLoggedUsers.ContainsKey(context.SessionId.ToString) Then
                     anonymousWritingIsDisallowed = mLoggedUsers(context.SessionId.ToString).IsReadonly
                 Else
                     anonymousWritingIsDisallowed = Not mServerConfig.EnableAccessToAllWindowsUsers
                 End If
+                End SyncLock
             End If
             If anonymousWritingIsDisallowed Then
                 Dim myResult As New ServiceResult(StatusCodes.BadUserAccessDenied, TestiOpcUa.OPCUA_NoWriteAllowed)
@@ -150,7 +152,9 @@ Public Class LandadorServer
         Dim sr As New SessionRow(Me, session)
         Me.sessionTrace(sr.Name, reason.ToString)
         If reason = SessionEventReason.Closing Then
-            If Me.mLoggedUsers.ContainsKey(session.Id.ToString) Then Me.mLoggedUsers.Remove(session.Id.ToString)
+            SyncLock mLock
+                If Me.mLoggedUsers.ContainsKey(session.Id.ToString) Then Me.mLoggedUsers.Remove(session.Id.ToString)
+            End SyncLock
         End If
     End Sub
     Private Sub sessionTrace(ByVal sessionName As String, ByVal str As String, ByVal ParamArray args() As Object)
@@ -206,7 +210,7 @@ Public Class LandadorServer
     Private Sub VerifyPassword(ByVal session As Session, ByVal userNameToken As UserNameIdentityToken)
         Dim isAuthetified As Boolean = False
         'Controllo windows user
-        Dim usr As WindowsIdentity = Advapi32.Login(userNameToken.UserName, userNameToken.DecryptedPassword, "")
+        Using usr As WindowsIdentity = Advapi32.Login(userNameToken.UserName, userNameToken.DecryptedPassword, "")
         If usr IsNot Nothing AndAlso mServerConfig.EnableAccessToAllWindowsUsers Then
             isAuthetified = True
         End If
@@ -221,9 +225,12 @@ Public Class LandadorServer
                 isAuthetified = ConfigUser IsNot Nothing AndAlso ConfigUser.Password = userNameToken.DecryptedPassword
             End If
             If isAuthetified Then
-                mLoggedUsers(session.Id.ToString) = ConfigUser
+                SyncLock mLock
+                    mLoggedUsers(session.Id.ToString) = ConfigUser
+                End SyncLock
             End If
         End If
+        End Using
 
         If isAuthetified = False Then
             Dim myResult As New ServiceResult(StatusCodes.BadUserAccessDenied, TestiOpcUa.LoginFailed.FormatWith(userNameToken.UserName))
