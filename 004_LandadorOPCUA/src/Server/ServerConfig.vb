@@ -260,7 +260,7 @@ Public Class ServerConfig
 
     Public Property AuthenticationCertificateEnabled() As Boolean
         Get
-            Return False
+            Return mAuthenticationCertificateEnabled
         End Get
         Set(ByVal value As Boolean)
             mAuthenticationCertificateEnabled = value
