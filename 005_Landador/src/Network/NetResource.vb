@@ -176,15 +176,16 @@ Friend Class NetResource
             MsgBox(excep.Message)
         End Try
 
-        ' Allocate 16k, same as Explorer seems to, and let's see
-        ' if it gets us all the resources in 1 call...16k seems plenty.
+        ' Allocate 16k, same as Explorer seems to.
         lpBufferSize = 16384
         lpBuffer = Marshal.AllocHGlobal(lpBufferSize)
-        ' Only one WNetEnumResource call is made, so the result holds at most what fits in this
-        ' 16384-byte buffer.
+        ' WNetEnumResource is called repeatedly, each batch filling at most this 16384-byte
+        ' buffer, until it reports that no more items remain (259).
+        Do
         Dim dwCount As Integer = -1
         lpBufferSize = 16384
         lRetVal = WNetEnumResource(hEnum, dwCount, lpBuffer, lpBufferSize)
+        If lRetVal = 259 Then Exit Do
 
         ' Bail out if there was an error
         If Not lRetVal = 0 OrElse dwCount < 1 Then
@@ -224,6 +225,7 @@ Friend Class NetResource
             bufferPos = bufferPos + Marshal.SizeOf(netRes)
 
         Next
+        Loop
 
         ' Freed after the loop, because every PtrToStructure call reads from this buffer.
         Marshal.FreeHGlobal(lpBuffer)
