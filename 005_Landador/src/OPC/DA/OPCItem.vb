@@ -190,6 +190,7 @@ Public Class OPCItem
             ' key through GetKeyForItem, which reads the old handle.
             Me.Parent.Items.ChangeKey(Me, Value)
             mClientHandle = Value
+            If Value > sHandleCount Then sHandleCount = Value
         End Set
     End Property
     Public Property CanonicalDataType() As VarEnum
@@ -308,7 +309,8 @@ Public Class OPCItem
                     End Select
                 End If
                 ' Setting the same status again returns before this line and raises no event.
-                Me.OnStatusChanged(mStatus)
+                ' Going to Stopped is already notified by disconnect.
+                If Value <> Common.ConnectionState.Stopped Then Me.OnStatusChanged(mStatus)
             End If
         End Set
     End Property
