@@ -314,7 +314,7 @@ Namespace OPC
                     Return GetType(Single())
                 Case VarEnum.VT_ARRAY Or VarEnum.VT_R8
                     Return GetType(Double())
-                Case VarEnum.VT_ARRAY Or VarEnum.VT_CY
+                Case VarEnum.VT_ARRAY Or VarEnum.VT_CY, VarEnum.VT_ARRAY Or VarEnum.VT_DECIMAL
                     Return GetType(Decimal())
                 Case VarEnum.VT_ARRAY Or VarEnum.VT_BOOL
                     Return GetType(Boolean())
