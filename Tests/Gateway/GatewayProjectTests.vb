@@ -78,6 +78,18 @@ Namespace Gateway
         End Sub
 
         <Fact>
+        Public Sub VariableWindowAddsNothingOnAGroupWithoutItems()
+            mServer.Groups.Add("Vuoto", 100, 0, 0, 0, -1)
+            Using f As New frmVariabili(mApp, mArea, Landador.Finestre.OpcType.DA)
+                f.Show(mForm)
+                Dim groups = CType(f.Controls.Find("cmbOPCGroup", True)(0), ComboBox)
+                groups.SelectedIndex = groups.Items.Count - 1
+                CType(f.Controls.Find("NavigationBar", True)(0), Controlli.NavigationBar).btnOK.PerformClick()
+            End Using
+            Assert.Empty(mArea.Variables)
+        End Sub
+
+        <Fact>
         Public Sub VariablesGridIsRefreshedWhenAValueChanges()
             Dim v = addVariable()
             mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)
@@ -96,8 +108,10 @@ Namespace Gateway
 
         <Fact>
         Public Sub OpcWindowShowsTheProjectsItemsWithTheirTimeStamp()
+            mApp.Progetto.OpzioniProgetto.DateTimeFormat.Index = 2
             invoke("msAddOPC_DA_Click", Nothing, EventArgs.Empty)
             Dim gui = CType(invoke("get_mOPCClientGUI"), Landador.OPC.OPCClientGUI)
+            Assert.Equal("yyyy-MM-dd HH:mm:ss.fff", CType(Client.ClientProjectTests.member(gui, "ctlLogger"), McLog.LoggerControl).Log.DateTimeFormat)
             Dim tree = Client.ClientProjectTests.tree(gui)
             tree.SelectedNode = tree.Nodes(0).Nodes(0)
             Application.DoEvents()
