@@ -192,7 +192,7 @@ End Namespace
 
 Namespace Utils
 
-    ''' <summary>The renderer switch also reached as Landador.Utils (001 writes Utils.SetManagerRenderer).</summary>
+    ''' <summary>The renderer switch also reached as Landador.Utils (LandadorOPCClient writes Utils.SetManagerRenderer).</summary>
     Public Module RendererManager
 
         Public Enum RendererType

@@ -10,9 +10,9 @@ Imports Landador.OPC.DA
 Namespace Client
 
     ''' <summary>
-    ''' Online jobs of the OPC DA/AE client (001) in its main form, against the DA and AE server
+    ''' Online jobs of the OPC DA/AE client (LandadorOPCClient) in its main form, against the DA and AE server
     ''' stand-ins (needs a display: xvfb-run). The form is shown, as server events reach it through
-    ''' the form's message loop. The form's members and tree nodes are 001's internals: they are
+    ''' the form's message loop. The form's members and tree nodes are LandadorOPCClient's internals: they are
     ''' reached by reflection or late binding.
     ''' </summary>
     Public Class ClientOnlineTests
@@ -47,7 +47,7 @@ Namespace Client
             Return ClientProjectTests.tree(mGui)
         End Function
 
-        ''' <summary>One of 001's property dialogs for a tree node, shown over the main form.</summary>
+        ''' <summary>One of LandadorOPCClient's property dialogs for a tree node, shown over the main form.</summary>
         Private Function showDialog(name As String, node As TreeNode) As Form
             Dim dialog As Form = CType(Activator.CreateInstance(GetType(OPCClientGUI).Assembly.GetType("Landador." & name), node, mGui), Form)
             dialog.Show(mForm)

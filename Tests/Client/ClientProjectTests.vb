@@ -8,7 +8,7 @@ Imports Landador.OPC.DA
 Namespace Client
 
     ''' <summary>
-    ''' Jobs of the OPC DA/AE client (001) through OPCClientGUI and its main form, the way modMain
+    ''' Jobs of the OPC DA/AE client (LandadorOPCClient) through OPCClientGUI and its main form, the way modMain
     ''' joins them (needs a display: xvfb-run).
     ''' </summary>
     Public Class ClientProjectTests

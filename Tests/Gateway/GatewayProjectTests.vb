@@ -45,7 +45,7 @@ Namespace Gateway
             mServer.Dispose()
         End Sub
 
-        ''' <summary>Waits for the server to give the items their types and first values, as 001's window leaves them.</summary>
+        ''' <summary>Waits for the server to give the items their types and first values, as LandadorOPCClient's window leaves them.</summary>
         Private Sub waitTypes()
             Dim t = Now
             Do While mServer.Groups(0).Items.Cast(Of OPCItem).Any(Function(i) i.CanonicalDataType = Runtime.InteropServices.VarEnum.VT_EMPTY OrElse i.TimeStamp = Date.MinValue) AndAlso (Now - t).TotalSeconds < 10

@@ -4,7 +4,7 @@ Imports Landador.OPC.AE
 
 Namespace Opc
 
-    ''' <summary>The jobs of an OPC AE client through 005's classes, against the AE server stand-in.</summary>
+    ''' <summary>The jobs of an OPC AE client through LandadorOPC's classes, against the AE server stand-in.</summary>
     Public Class OpcAEServerTests
 
         Private Const ProgID As String = "Landador.SimulationAE.1"

@@ -5,7 +5,7 @@ Imports Landador.OPC.DA
 
 Namespace Opc
 
-    ''' <summary>The jobs of an OPC DA client through 005's classes, against the DA server stand-in.</summary>
+    ''' <summary>The jobs of an OPC DA client through LandadorOPC's classes, against the DA server stand-in.</summary>
     Public Class OpcDAServerTests
 
         Private Const ProgID As String = "Landador.SimulationDA.1"

@@ -6,7 +6,7 @@ Imports Landador.OPCUA
 Namespace UaClient
 
     ''' <summary>
-    ''' A project of the UA client (002) joined as its main window joins it: a ClientInstance gives the
+    ''' A project of the UA client (LandadorUAClient) joined as its main window joins it: a ClientInstance gives the
     ''' project its configuration; a session to the stand-in's demo server holds a subscription with items
     ''' on the Demo variables.
     ''' </summary>
