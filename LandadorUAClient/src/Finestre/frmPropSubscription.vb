@@ -31,28 +31,28 @@ Friend Class frmPropSubscription
 
         AcceptButton = NavigationBar.btnOK
         CancelButton = NavigationBar.btnCancel
-        With CType(txtPublishingInterval, NumericUpDown)
+        With txtPublishingInterval
             .Minimum = 1
             .Maximum = 50000
             .AddMinMaxToToolTip(TT)
         End With
-        With CType(txtKeepAliveCount, NumericUpDown)
+        With txtKeepAliveCount
             .Minimum = 1
             .Maximum = 700000000
             .AddMinMaxToToolTip(TT)
         End With
-        With CType(txtLifetimeCount, NumericUpDown)
+        With txtLifetimeCount
             .Minimum = 3
             .Maximum = 2100000000
             .AddMinMaxToToolTip(TT)
         End With
 
-        With CType(txtMaxNotifications, NumericUpDown)
+        With txtMaxNotifications
             .Minimum = 0
             .Maximum = 2100000000
             .AddMinMaxToToolTip(TT)
         End With
-        With CType(txtPriority, NumericUpDown)
+        With txtPriority
             .Minimum = 0
             .Maximum = Byte.MaxValue
             .AddMinMaxToToolTip(TT)
@@ -78,11 +78,11 @@ Friend Class frmPropSubscription
 
             txtNome.Text = .Name
             chkPublishingEnabled.Checked = .PublishingEnabled
-            CType(txtPublishingInterval, NumericUpDown).SetValue(.PublishingInterval)
-            CType(txtKeepAliveCount, NumericUpDown).SetValue(.KeepAliveCount)
-            CType(txtLifetimeCount, NumericUpDown).SetValue(.LifetimeCount)
-            CType(txtMaxNotifications, NumericUpDown).SetValue(.MaxNotificationsPerPublish)
-            CType(txtPriority, NumericUpDown).SetValue(CInt(.Priority))
+            txtPublishingInterval.SetValue(.PublishingInterval)
+            txtKeepAliveCount.SetValue(.KeepAliveCount)
+            txtLifetimeCount.SetValue(.LifetimeCount)
+            txtMaxNotifications.SetValue(.MaxNotificationsPerPublish)
+            txtPriority.SetValue(CInt(.Priority))
 
             ' bugfix se modifichiamo una subscription creata non appliciamo il nome della sottoscrizione
             Dim readOnly1 As Boolean = (.State <> SubscriptionState.Created)
@@ -113,11 +113,11 @@ Friend Class frmPropSubscription
                     mNodoSottoscrizione.Text = txtNome.Text
                 End If
                 .PublishingEnabled = chkPublishingEnabled.Checked
-                .PublishingInterval = CType(txtPublishingInterval, NumericUpDown).IntegerValue
-                .KeepAliveCount = CType(txtKeepAliveCount, NumericUpDown).UIntegerValue
-                .LifetimeCount = CType(txtLifetimeCount, NumericUpDown).UIntegerValue
-                .MaxNotificationsPerPublish = CType(txtMaxNotifications, NumericUpDown).UIntegerValue
-                .Priority = CType(txtPriority, NumericUpDown).ByteValue
+                .PublishingInterval = txtPublishingInterval.IntegerValue
+                .KeepAliveCount = txtKeepAliveCount.UIntegerValue
+                .LifetimeCount = txtLifetimeCount.UIntegerValue
+                .MaxNotificationsPerPublish = txtMaxNotifications.UIntegerValue
+                .Priority = txtPriority.ByteValue
 
                 modifica(False)
                 mClientInstance.Modificato = True
@@ -156,14 +156,14 @@ Friend Class frmPropSubscription
             End With
         End If
         ' bugfix per avvisare quanto vale nella specifica UA il  LifetimeCount dato che Prosys Opc UA Server non accetta valori minori di 3 volte dei KeepAliveCount.
-        CType(txtLifetimeCount, NumericUpDown).Minimum = CType(txtKeepAliveCount, NumericUpDown).UIntegerValue * 3
+        txtLifetimeCount.Minimum = txtKeepAliveCount.UIntegerValue * 3
 
         ' Ticks are 100 ns, so 10000 ticks make one millisecond. The interval in ms times the
         ' count gives the timeout, e.g. 1000 ms × 10 = 10000 ms, shown as 0.00:00:10.000.
-        Dim ts As New TimeSpan(10000 * CType(txtPublishingInterval, NumericUpDown).IntegerValue * CType(txtKeepAliveCount, NumericUpDown).UIntegerValue)
+        Dim ts As New TimeSpan(10000 * txtPublishingInterval.IntegerValue * txtKeepAliveCount.UIntegerValue)
         lblKeepAliveCountMs.Text = ts.ToString("d\.hh\:mm\:ss\.fff")
 
-        ts = New TimeSpan(10000 * CType(txtPublishingInterval, NumericUpDown).IntegerValue * CType(txtLifetimeCount, NumericUpDown).UIntegerValue)
+        ts = New TimeSpan(10000 * txtPublishingInterval.IntegerValue * txtLifetimeCount.UIntegerValue)
         lblLifetimeCountMs.Text = ts.ToString("d\.hh\:mm\:ss\.fff")
         modifica(True)
     End Sub
