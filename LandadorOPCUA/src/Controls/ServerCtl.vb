@@ -24,7 +24,6 @@ Partial Public Class ServerCtl
         End Get
         Set(value As Color)
             MyBase.BackColor = value
-            Dim c As Color = Landador.Controlli.Drawing.Colors.DarkColor(value, 15)
             If value = SystemColors.Control Then
                 grdSession.Styles.EmptyArea.BackColor = SystemColors.Window
                 grdSubscription.Styles.EmptyArea.BackColor = SystemColors.Window
