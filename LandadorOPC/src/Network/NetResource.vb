@@ -182,49 +182,49 @@ Friend Class NetResource
         ' WNetEnumResource is called repeatedly, each batch filling at most this 16384-byte
         ' buffer, until it reports that no more items remain (259).
         Do
-        Dim dwCount As Integer = -1
-        lpBufferSize = 16384
-        lRetVal = WNetEnumResource(hEnum, dwCount, lpBuffer, lpBufferSize)
-        If lRetVal = 259 Then Exit Do
+            Dim dwCount As Integer = -1
+            lpBufferSize = 16384
+            lRetVal = WNetEnumResource(hEnum, dwCount, lpBuffer, lpBufferSize)
+            If lRetVal = 259 Then Exit Do
 
-        ' Bail out if there was an error
-        If Not lRetVal = 0 OrElse dwCount < 1 Then
-            Marshal.FreeHGlobal(lpBuffer)
-            WNetCloseEnum(hEnum)
-            Return
-        End If
-
-        ' Entries sit back to back from the buffer start; Int64 keeps the address intact in a
-        ' 64-bit process.
-        Dim bufferPos As Long = lpBuffer.ToInt64
-        For i As Integer = 0 To dwCount - 1
-            Dim o As NET_RESOURCE = DirectCast(Marshal.PtrToStructure(New IntPtr(bufferPos), GetType(NET_RESOURCE)), NET_RESOURCE)
-
-            Dim netRes As NET_RESOURCE
-            Dim newChild As NetResource
-
-            netRes = o
-            newChild = New NetResource
-            newChild.mvNetRes = netRes
-            newChild.mvAmRoot = False
-
-            ' Only printer-enumeration entries whose display type is SHARE get marked; other
-            ' display types stay unmarked.
-            If printer AndAlso netRes.dwDisplayType = RESOURCE_DISPLAYTYPE.SHARE Then
-                newChild.mvAmPrinter = True
+            ' Bail out if there was an error
+            If Not lRetVal = 0 OrElse dwCount < 1 Then
+                Marshal.FreeHGlobal(lpBuffer)
+                WNetCloseEnum(hEnum)
+                Return
             End If
 
-            ' Add this child to the collection
-            If printer Then
-                mvPrinters.Add(newChild)
-            Else
-                mvChildren.Add(newChild)
-            End If
-            ' The step is 32 bytes in a 32-bit process and 48 in a 64-bit one, for four Integers
-            ' plus four pointers.
-            bufferPos = bufferPos + Marshal.SizeOf(netRes)
+            ' Entries sit back to back from the buffer start; Int64 keeps the address intact in a
+            ' 64-bit process.
+            Dim bufferPos As Long = lpBuffer.ToInt64
+            For i As Integer = 0 To dwCount - 1
+                Dim o As NET_RESOURCE = DirectCast(Marshal.PtrToStructure(New IntPtr(bufferPos), GetType(NET_RESOURCE)), NET_RESOURCE)
 
-        Next
+                Dim netRes As NET_RESOURCE
+                Dim newChild As NetResource
+
+                netRes = o
+                newChild = New NetResource
+                newChild.mvNetRes = netRes
+                newChild.mvAmRoot = False
+
+                ' Only printer-enumeration entries whose display type is SHARE get marked; other
+                ' display types stay unmarked.
+                If printer AndAlso netRes.dwDisplayType = RESOURCE_DISPLAYTYPE.SHARE Then
+                    newChild.mvAmPrinter = True
+                End If
+
+                ' Add this child to the collection
+                If printer Then
+                    mvPrinters.Add(newChild)
+                Else
+                    mvChildren.Add(newChild)
+                End If
+                ' The step is 32 bytes in a 32-bit process and 48 in a 64-bit one, for four Integers
+                ' plus four pointers.
+                bufferPos = bufferPos + Marshal.SizeOf(netRes)
+
+            Next
         Loop
 
         ' Freed after the loop, because every PtrToStructure call reads from this buffer.

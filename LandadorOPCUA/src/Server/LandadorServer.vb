@@ -120,11 +120,11 @@ Public Class LandadorServer
             End If
             If context.UserIdentity.TokenType = UserTokenType.UserName Then
                 SyncLock mLock
-                If mLoggedUsers.ContainsKey(context.SessionId.ToString) Then
-                    anonymousWritingIsDisallowed = mLoggedUsers(context.SessionId.ToString).IsReadonly
-                Else
-                    anonymousWritingIsDisallowed = Not mServerConfig.EnableAccessToAllWindowsUsers
-                End If
+                    If mLoggedUsers.ContainsKey(context.SessionId.ToString) Then
+                        anonymousWritingIsDisallowed = mLoggedUsers(context.SessionId.ToString).IsReadonly
+                    Else
+                        anonymousWritingIsDisallowed = Not mServerConfig.EnableAccessToAllWindowsUsers
+                    End If
                 End SyncLock
             End If
             If anonymousWritingIsDisallowed Then
@@ -211,25 +211,25 @@ Public Class LandadorServer
         Dim isAuthetified As Boolean = False
         'Controllo windows user
         Using usr As WindowsIdentity = Advapi32.Login(userNameToken.UserName, userNameToken.DecryptedPassword, "")
-        If usr IsNot Nothing AndAlso mServerConfig.EnableAccessToAllWindowsUsers Then
-            isAuthetified = True
-        End If
-        If Not isAuthetified Then
-            Dim ConfigUser As User
-            If usr IsNot Nothing Then
-                ConfigUser = mServerConfig.GetWindowsUser(userNameToken.UserName, usr)
-                isAuthetified = ConfigUser IsNot Nothing
-            Else
-                'Controllo internal user
-                ConfigUser = mServerConfig.GetInternalUser(userNameToken.UserName)
-                isAuthetified = ConfigUser IsNot Nothing AndAlso ConfigUser.Password = userNameToken.DecryptedPassword
+            If usr IsNot Nothing AndAlso mServerConfig.EnableAccessToAllWindowsUsers Then
+                isAuthetified = True
             End If
-            If isAuthetified Then
-                SyncLock mLock
-                    mLoggedUsers(session.Id.ToString) = ConfigUser
-                End SyncLock
+            If Not isAuthetified Then
+                Dim ConfigUser As User
+                If usr IsNot Nothing Then
+                    ConfigUser = mServerConfig.GetWindowsUser(userNameToken.UserName, usr)
+                    isAuthetified = ConfigUser IsNot Nothing
+                Else
+                    'Controllo internal user
+                    ConfigUser = mServerConfig.GetInternalUser(userNameToken.UserName)
+                    isAuthetified = ConfigUser IsNot Nothing AndAlso ConfigUser.Password = userNameToken.DecryptedPassword
+                End If
+                If isAuthetified Then
+                    SyncLock mLock
+                        mLoggedUsers(session.Id.ToString) = ConfigUser
+                    End SyncLock
+                End If
             End If
-        End If
         End Using
 
         If isAuthetified = False Then

@@ -672,69 +672,69 @@ Public Class BrowseUA
         mAttributeInfoList.Clear()
         grdAtt.BeginUpdate()
         Try
-        For ii As Int32 = 0 To values.Count - 1
+            For ii As Int32 = 0 To values.Count - 1
 
-            ' skip attributes which are not supported.
-            If StatusCode.IsBad(values(ii).StatusCode) AndAlso values(ii).StatusCode = StatusCodes.BadAttributeIdInvalid Then
-                Continue For
-            End If
+                ' skip attributes which are not supported.
+                If StatusCode.IsBad(values(ii).StatusCode) AndAlso values(ii).StatusCode = StatusCodes.BadAttributeIdInvalid Then
+                    Continue For
+                End If
 
-            ' display the value.
-            Dim attributeId As UInt32 = nodesToRead(ii).AttributeId
+                ' display the value.
+                Dim attributeId As UInt32 = nodesToRead(ii).AttributeId
 
-            Dim ai As New AttributeInfo(Attributes.GetBrowseName(attributeId))
-            ai.StringType = Attributes.GetBuiltInType(attributeId).ToString()
-            ' A value rank of 0 or more denotes an array; -1 denotes a scalar.
-            If Attributes.GetValueRank(attributeId) >= 0 Then
-                ai.StringType = "Array of" + ai.StringType
-            End If
+                Dim ai As New AttributeInfo(Attributes.GetBrowseName(attributeId))
+                ai.StringType = Attributes.GetBuiltInType(attributeId).ToString()
+                ' A value rank of 0 or more denotes an array; -1 denotes a scalar.
+                If Attributes.GetValueRank(attributeId) >= 0 Then
+                    ai.StringType = "Array of" + ai.StringType
+                End If
 
-            If (StatusCode.IsBad(values(ii).StatusCode)) Then
-                ai.StringValue = values(ii).StatusCode.ToString()
-            Else
-                Dim valoreVariant As [Variant] = values(ii).WrappedValue
-                If Not (valoreVariant = [Variant].Null) Then
-                    ' Once a value is present, the declared attribute type is replaced by the type
-                    ' actually returned. An ExtensionObject, or an array whose first element is
-                    ' one, is named after the body type.
-                    ai.StringType = FormUtils.TypeInfoToString(valoreVariant.TypeInfo)
-                    Dim value As Object = valoreVariant.Value
-                    Dim tipoExtension As String = String.Empty
-                    If TypeOf value Is ExtensionObject Then
-                        tipoExtension += DirectCast(value, ExtensionObject).Body.[GetType]().Name
-                    ElseIf TypeOf value Is Array Then
-                        Dim valori As Array = valoreVariant.Value
-                        If valori.Length > 0 Then
-                            value = valori.GetValue(0)
-                            If TypeOf value Is ExtensionObject Then
-                                tipoExtension = "Array of " & DirectCast(value, ExtensionObject).Body.[GetType]().Name
+                If (StatusCode.IsBad(values(ii).StatusCode)) Then
+                    ai.StringValue = values(ii).StatusCode.ToString()
+                Else
+                    Dim valoreVariant As [Variant] = values(ii).WrappedValue
+                    If Not (valoreVariant = [Variant].Null) Then
+                        ' Once a value is present, the declared attribute type is replaced by the type
+                        ' actually returned. An ExtensionObject, or an array whose first element is
+                        ' one, is named after the body type.
+                        ai.StringType = FormUtils.TypeInfoToString(valoreVariant.TypeInfo)
+                        Dim value As Object = valoreVariant.Value
+                        Dim tipoExtension As String = String.Empty
+                        If TypeOf value Is ExtensionObject Then
+                            tipoExtension += DirectCast(value, ExtensionObject).Body.[GetType]().Name
+                        ElseIf TypeOf value Is Array Then
+                            Dim valori As Array = valoreVariant.Value
+                            If valori.Length > 0 Then
+                                value = valori.GetValue(0)
+                                If TypeOf value Is ExtensionObject Then
+                                    tipoExtension = "Array of " & DirectCast(value, ExtensionObject).Body.[GetType]().Name
+                                End If
                             End If
                         End If
-                    End If
-                    If tipoExtension.IsNotEmptyOrWhiteSpace Then
-                        ai.StringType = tipoExtension
-                    End If
-                    ai.StringValue = FormUtils.AttributeToString(mSession, attributeId, valoreVariant)
-                    ' Only the Value attribute can be handed to the host.
-                    ai.Selezionabile = (attributeId = Attributes.Value)
+                        If tipoExtension.IsNotEmptyOrWhiteSpace Then
+                            ai.StringType = tipoExtension
+                        End If
+                        ai.StringValue = FormUtils.AttributeToString(mSession, attributeId, valoreVariant)
+                        ' Only the Value attribute can be handed to the host.
+                        ai.Selezionabile = (attributeId = Attributes.Value)
 
+                    End If
                 End If
+
+                ai.NodeToRead = nodesToRead(ii)
+                ai.DataValue = values(ii)
+                mAttributeInfoList.Add(ai)
+                addSottoAttributi(ai)
+            Next
+
+            ' fetch any properties.
+            If showProperties Then
+                readProperties(idNodo)
             End If
 
-            ai.NodeToRead = nodesToRead(ii)
-            ai.DataValue = values(ii)
-            mAttributeInfoList.Add(ai)
-            addSottoAttributi(ai)
-        Next
-
-        ' fetch any properties.
-        If showProperties Then
-            readProperties(idNodo)
-        End If
-
-        ' Properties are appended after the attributes, so the grid shows all attributes first,
-        ' then all properties.
-        createTree()
+            ' Properties are appended after the attributes, so the grid shows all attributes first,
+            ' then all properties.
+            createTree()
         Finally
             grdAtt.EndUpdate()
         End Try
