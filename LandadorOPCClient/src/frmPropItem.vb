@@ -163,7 +163,6 @@ Friend Class frmPropItem
                 If .ItemID <> txtItemID.Text Then
                     Try
                         .ItemID = txtItemID.Text
-                        mNi.Text = .ItemID
                         mNi.GridItem.ItemName = .ItemID
                     Catch ex As OPCException
                         mOPCClient.Logger.WriteError(ex.ErrorCodeAndMessage, True)

@@ -158,18 +158,16 @@ Public Class OpcDaMap
     ''' <param name="o">Value to write.</param>
     Public Overrides Sub Write(ByVal o As Object)
         If IsWritable Then
-            If mItem IsNot Nothing Then
-                ' Set before AsyncWrite so that the update caused by this write is not mirrored
-                ' back. It is cleared again if AsyncWrite throws.
-                mNoUpdate = True
-                LandadorApplication.Logger.WriteTrace(TestiLoc.ScritturaVariabileOPC.FormatWith(mItem.ItemID, Converter.AllToString(o)), True)
-                Try
-                    mItem.AsyncWrite(o)
-                Catch ex As Exception
-                    mNoUpdate = False
-                    LandadorApplication.Logger.WriteError(ex.ToString, True)
-                End Try
-            End If
+            ' Set before AsyncWrite so that the update caused by this write is not mirrored
+            ' back. It is cleared again if AsyncWrite throws.
+            mNoUpdate = True
+            LandadorApplication.Logger.WriteTrace(TestiLoc.ScritturaVariabileOPC.FormatWith(mItem.ItemID, Converter.AllToString(o)), True)
+            Try
+                mItem.AsyncWrite(o)
+            Catch ex As Exception
+                mNoUpdate = False
+                LandadorApplication.Logger.WriteError(ex.ToString, True)
+            End Try
         End If
     End Sub
 
