@@ -139,6 +139,10 @@ Namespace Client
             Assert.Equal(13, group.Items.Count)
             Assert.Contains(group.Items.Cast(Of OPCItem), Function(i) i.ItemID = "Memory.Arrays.Int32")
             Assert.All(group.Items.Cast(Of OPCItem), Sub(i) Assert.Equal(ConnectionState.Started, i.Status))
+            ' With nothing selected in the browser, the branch command adds nothing.
+            CType(prop(prop(mForm, "ctlBrowseDA"), "tv"), TreeView).SelectedNode = Nothing
+            menu("cmsOPCBrowseTuttoIlRamo").PerformClick()
+            Assert.Equal(13, group.Items.Count)
         End Sub
 
         <Fact>

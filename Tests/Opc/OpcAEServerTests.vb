@@ -51,6 +51,27 @@ Namespace Opc
             End Using
         End Sub
 
+        <Fact>
+        Public Sub Browser_AddsTheSourcesOfTheAreasOnly()
+            Using server As New OPCServerAE(ProgID), f As New Form, b As New Landador.OPC.Controlli.OPCBrowseAE
+                f.Controls.Add(b)
+                f.Show()
+                Dim sources As New List(Of String)
+                AddHandler b.ConnectsSources, Sub(ids) sources.AddRange(ids)
+                b.UpdateOPCServerList(server)
+                ' Disconnected, the roots can't be browsed and give no source.
+                b.AddAllTags()
+                server.Connect()
+                Dim tv = CType(b.GetType().GetProperty("tv", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(b), TreeView)
+                tv.SelectedNode = tv.Nodes(1)
+                b.AddBranchTags()
+                Assert.Empty(sources)
+                tv.SelectedNode = tv.Nodes(0)
+                b.AddBranchTags()
+                Assert.NotEmpty(sources)
+            End Using
+        End Sub
+
     End Class
 
 End Namespace

@@ -362,6 +362,7 @@ Namespace OPC.AE
 					Else
 						Marshal.DestroyStructure(IntPtr, GetType(SERVER_STATUS_32))
 					End If
+					Marshal.FreeCoTaskMem(IntPtr)
 				End If
 			End Try
 		End Sub

@@ -331,9 +331,10 @@ Namespace OPC.Controlli
                     Exit Sub
                 Case TipiNodo.Server, TipiNodo.Area
                     ' An area that was never expanded is browsed here, so collecting from the top
-                    ' walks the whole area tree.
-                    If node.Espanso = False Then Me.browse(node)
-                    For Each n As BrowserNode In node.Nodes
+                    ' walks the whole area tree. The Events root lists categories, not areas, and
+                    ' is not browsed. A placeholder left by a browse that could not run is skipped.
+                    If node.Espanso = False AndAlso node.IsAreaOrSource Then Me.browse(node)
+                    For Each n As BrowserNode In node.Nodes.OfType(Of BrowserNode)()
                         Select Case n.Tipo
                             Case TipiNodo.Source
                                 array.Add(n.ItemID)

@@ -283,6 +283,7 @@ Partial Public Class OPCBrowseDA
         If tv.Nodes.Count > 0 Then
             Dim mItemIDs As New List(Of String)
             Dim nodo As BrowserNode = CType(tv.SelectedNode, BrowserNode)
+            If nodo Is Nothing Then Exit Sub
             ' A selected item stands for its parent folder, and a property for the folder above
             ' its item.
             Select Case nodo.Tipo

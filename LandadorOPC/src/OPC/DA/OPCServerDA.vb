@@ -764,6 +764,7 @@ Namespace OPC.DA
                     Else
                         Marshal.DestroyStructure(statusInfo, GetType(SERVER_STATUS_32))
                     End If
+                    Marshal.FreeCoTaskMem(statusInfo)
                 End If
 
             End Try
