@@ -68,6 +68,30 @@ Namespace Gateway
             Return mArea.Variables.Last()
         End Function
 
+        ''' <summary>The mapping window of the register area, as the tree's command opens it.</summary>
+        Private Function mapping() As frmMapping
+            Dim f As New frmMapping(mApp, CType(mForm.TV.Nodes(0), ModbusUI.NodoSlave), CType(mForm.TV.Nodes(0).Nodes(1), ModbusUI.NodoMemoryArea))
+            f.Show(mForm)
+            Application.DoEvents()
+            Return f
+        End Function
+
+        ''' <summary>Drops the selected rows of grdOPC ("OPC") or of grd itself (any other payload) on a row of grd, as a drag does.</summary>
+        Private Shared Sub drop(f As frmMapping, row As Integer, payload As String)
+            Dim p = f.grd.PointToScreen(New Point(5, Enumerable.Range(0, f.grd.Height).First(Function(y) f.grd.HitTest(5, y).Row = row)))
+            Dim e As New DragEventArgs(New DataObject(payload), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move)
+            f.grd.GetType().GetMethod("OnDragOver", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.grd, {e})
+            f.GetType().GetMethod("grd_DragDrop", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, {f.grd, e})
+        End Sub
+
+        ''' <summary>Selects the rows of grdOPC whose item is one of the given ones.</summary>
+        Private Shared Sub selectItems(f As frmMapping, ParamArray itemIDs As String())
+            For r = f.grdOPC.Rows.Fixed To f.grdOPC.Rows.Count - 1
+                Dim item = TryCast(f.grdOPC.Rows(r).UserData, OPCItem)
+                f.grdOPC.Rows(r).Selected = item IsNot Nothing AndAlso itemIDs.Contains(item.ItemID)
+            Next
+        End Sub
+
         <Fact>
         Public Sub VariablesGridShowsAddressAndDataType()
             addVariable()
@@ -159,16 +183,21 @@ Namespace Gateway
             End Try
         End Sub
 
-        <Fact>
-        Public Sub VariableIsDuplicatedOnTheNextAddress()
+        <Theory>
+        <InlineData(ModbusSlaveDataType._INT, 1, 2US)>
+        <InlineData(ModbusSlaveDataType._ARRAY_OF_INT, 5, 6US)>
+        Public Sub VariableIsDuplicatedOnTheNextAddress(type As ModbusSlaveDataType, length As Integer, address As UShort)
             Dim v = addVariable()
+            v.DataType = type
+            v.Length = length
             Using f As New frmVariabili(mApp, mArea, v, Landador.Finestre.OpcType.DA)
                 f.Show(mForm)
                 f.btnDuplica.PerformClick()
                 f.Close()
             End Using
             Assert.Equal(2, mArea.Variables.Count)
-            Assert.Equal(2US, mArea.Variables(1).AddressBase1)
+            Assert.Equal(address, mArea.Variables(1).AddressBase1)
+            Assert.Equal(length, mArea.Variables(1).Length)
             Assert.Same(mItem, CType(mApp.Progetto.DictionaryVars(mArea.Variables(1)).Map1, OpcDaMap).Item)
         End Sub
 
@@ -183,22 +212,63 @@ Namespace Gateway
 
         <Fact>
         Public Sub DroppedWordAfterBitsGoesOnTheNextRegister()
-            Using f As New frmMapping(mApp, CType(mForm.TV.Nodes(0), ModbusUI.NodoSlave), CType(mForm.TV.Nodes(0).Nodes(1), ModbusUI.NodoMemoryArea))
-                f.Show(mForm)
-                Application.DoEvents()
+            Using f = mapping()
                 ' Int16, Boolean and Int32, dropped on the area's first register.
-                For r = f.grdOPC.Rows.Fixed To f.grdOPC.Rows.Count - 1
-                    f.grdOPC.Rows(r).Selected = f.grdOPC.Rows(r).UserData IsNot Nothing
-                Next
-                Dim p = f.grd.PointToScreen(New Point(5, CInt(f.grd.Rows(0).HeightDisplay * 1.5)))
-                f.grd.GetType().GetMethod("OnDragOver", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.grd, {New DragEventArgs(New DataObject("OPC"), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move)})
-                f.GetType().GetMethod("dragDropOPC", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                selectItems(f, "Memory.Int16", "Memory.Boolean", "Memory.Int32")
+                drop(f, 1, "OPC")
                 f.Close()
             End Using
             Dim bit = mArea.Variables.Single(Function(x) x.DataType = ModbusSlaveDataType.Bit)
             Dim dword = mArea.Variables.Single(Function(x) x.DataType = ModbusSlaveDataType._DINT)
             Assert.Equal(2US, bit.AddressBase1)
             Assert.Equal(3US, dword.AddressBase1)
+        End Sub
+
+        <Fact>
+        Public Sub DroppedItemsFitUpToTheAreasLastRegister()
+            mArea.Length = 11
+            mApp.Progetto.DefaultArrayLength = 3
+            mServer.Groups(0).Items.Add("Memory.Arrays.Int32", -1)
+            mServer.Groups(0).SetStatus(Landador.OPC.Common.ConnectionState.Started, True)
+            waitTypes()
+            Using f = mapping()
+                selectItems(f, "Memory.Int16")
+                drop(f, 11, "OPC")
+                ' An array takes the length of its value, not the project's default: five elements of two registers.
+                selectItems(f, "Memory.Arrays.Int32")
+                drop(f, 1, "OPC")
+                f.Close()
+            End Using
+            Assert.Equal(11US, mArea.Variables.Single(Function(x) x.DataType = ModbusSlaveDataType._INT).AddressBase1)
+            Assert.Equal(5, mArea.Variables.Single(Function(x) x.DataType = ModbusSlaveDataType._ARRAY_OF_DINT).Length)
+        End Sub
+
+        <Fact>
+        Public Sub VariableMovedWithAllItsRowsLandsOnceOnTheDropRow()
+            mArea.Length = 5
+            Dim v = addVariable()
+            v.DataType = ModbusSlaveDataType._DINT
+            Using f = mapping()
+                f.grd.Rows(1).Selected = True
+                f.grd.Rows(2).Selected = True
+                drop(f, 4, "VAR")
+                f.Close()
+            End Using
+            Assert.Equal(4US, v.AddressBase1)
+            Assert.Same(v, mArea.Variables.Single())
+        End Sub
+
+        <Fact>
+        Public Sub VariablesGridSortsByTheClickedColumn()
+            For Each n In {"B", "A", "C"}
+                addVariable().Name = n
+            Next
+            mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)
+            invoke("AggiornaGrids", True)
+            ' By address first, so that the name is another key than the one chosen before.
+            invoke("grdVariabili_BeforeSort", mForm.grdVariabili, New C1.Win.C1FlexGrid.SortColEventArgs(1, C1.Win.C1FlexGrid.SortFlags.Ascending))
+            invoke("grdVariabili_BeforeSort", mForm.grdVariabili, New C1.Win.C1FlexGrid.SortColEventArgs(0, C1.Win.C1FlexGrid.SortFlags.Ascending))
+            Assert.Equal("A", mForm.grdVariabili.GetDataDisplay(1, 0))
         End Sub
 
         <Fact>

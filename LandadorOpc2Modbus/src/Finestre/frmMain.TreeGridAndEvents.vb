@@ -294,7 +294,7 @@ Partial Class frmMain
         h.SortBy(VariableComparer.ComparerType.VALORE)
         GoTo sort
       Case grdVariabiliCols.Name
-        h = Nothing
+        h.SortBy(VariableComparer.ComparerType.NOME)
 ' Shared sort block. The three cases above jump here after choosing the comparer type.
 sort:
         mVariables.Sort(VariableComparer.Default)

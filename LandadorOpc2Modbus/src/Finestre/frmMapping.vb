@@ -719,7 +719,7 @@ Partial Friend Class frmMapping
                     eliminaVariabile([var])
                 End If
                 rr += 1
-            Loop While CShort(.GetUserData(rr, 0)) < (clientAddress + addressCalc)
+            Loop While rr < .Rows.Count AndAlso CShort(.GetUserData(rr, 0)) < (clientAddress + addressCalc)
 
             'Devo aggiungere le variabili coinvolte
             For Each r1 As C1.Win.C1FlexGrid.Row In Me.grdOPC.Rows.Selected
@@ -923,7 +923,8 @@ Partial Friend Class frmMapping
             ' Same dry run as in dragDropOPC, but sizes come from the existing variables, and rows
             ' without a variable are ignored.
             For Each r In .Rows.Selected
-                If r.UserData IsNot Nothing Then
+                ' A variable that spans several selected rows is counted once.
+                If r.UserData IsNot Nothing AndAlso Not lsv.Contains(CType(r.UserData, Landador.Modbus.Variable)) Then
                     obj = r.UserData
                     [var] = CType(obj, Landador.Modbus.Variable)
                     lsv.Add([var])
@@ -960,7 +961,7 @@ Partial Friend Class frmMapping
                     End If
                 End If
                 rr += 1
-            Loop While CShort(.GetUserData(rr, 0)) < (clientAddress + addressCalc)
+            Loop While rr < .Rows.Count AndAlso CShort(.GetUserData(rr, 0)) < (clientAddress + addressCalc)
 
             'Devo riassociare le variabili coinvolte
             For Each v As Landador.Modbus.Variable In lsv
@@ -1003,13 +1004,14 @@ Partial Friend Class frmMapping
 
     ''' <summary>
     ''' Returns 1 for scalars. Arrays and strings start at DefaultArrayLength. A string with a
-    ''' current value uses its text length, and an empty string falls back to the default.
+    ''' current value uses its text length, and an empty string falls back to the default. An array
+    ''' uses the length of its current value, and fewer than 2 elements fall back to the default.
     ''' </summary>
     Private Function getElementNumber(ByVal item As OPC.DA.OPCItem, ByVal type As VarEnum) As Integer
         Dim size As Integer = 1
         If OPC.UtilityOPC.VarEnumIsArray(type) OrElse type = VarEnum.VT_BSTR Then
             size = Me.mLandadorApplication.Progetto.DefaultArrayLength
-            If item.Value Is Nothing = False Then
+            If item.Value Is Nothing = False AndAlso type = VarEnum.VT_BSTR Then
                 If type = VarEnum.VT_BSTR Then
                     size = item.Value.ToString.Length
                 End If

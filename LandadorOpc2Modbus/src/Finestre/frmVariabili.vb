@@ -733,8 +733,9 @@ Friend Class frmVariabili
           .Bit += 1
         End If
       Else
-        ' Any other type advances by its element count, e.g. NumElem 2 at address 10 gives 12.
-        .AddressBase1 += CUShort(ModbusUIConfig.Config.Definition.ElencoTipoDati.FindByID(.DataType).NumElem)
+        ' Any other type advances by the registers or bits the original covers, e.g. a DINT (2
+        ' registers) at address 10 gives 12, and an array of 5 INT at address 10 gives 15.
+        .AddressBase1 += CUShort(mVariabile.NumElements)
       End If
     End With
     mVariabile = v

@@ -10,6 +10,7 @@ Public Class VariableComparer
         TIPO_INDIRIZZO
         TIPO_DATI
         VALORE
+        NOME
     End Enum
 
     Public Shared ReadOnly Property [Default] As New VariableComparer
@@ -38,6 +39,8 @@ Public Class VariableComparer
                 Else
                     r = String.Compare(x.ValueToString, y.ValueToString, StringComparison.CurrentCulture)
                 End If
+            Case ComparerType.NOME
+                r = String.Compare(x.Name, y.Name, StringComparison.CurrentCulture)
         End Select
         If r = 0 Then r = (CInt(x.AddressBase1) * 16 + x.Bit).CompareTo(CInt(y.AddressBase1) * 16 + y.Bit)
         Return If(IsAscending, r, -r)
