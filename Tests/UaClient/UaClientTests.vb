@@ -170,8 +170,10 @@ Namespace UaClient
             Assert.Same(s, mClient.Project.Sessions("Linea2"))
         End Sub
 
-        <Fact>
-        Public Sub CancelOnTheSaveChangesPromptKeepsTheWindowAndTheProject()
+        <Theory>
+        <InlineData(False)>
+        <InlineData(True)>
+        Public Sub CancelOnTheSaveChangesPromptOrOnItsSaveKeepsTheWindowAndTheProject(save As Boolean)
             Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "UaClientClose")
             Dim c As New ClientInstance(IO.Path.Combine(dir, "c.log"), IO.Path.Combine(dir, "c.ini"), False)
             Dim form = CType(GetType(ClientInstance).GetProperty("FormMain", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(c), Windows.Forms.Form)
@@ -179,21 +181,42 @@ Namespace UaClient
             c.ShowForm()
             modified.SetValue(c, True)
             Dim project = c.Project
-            ' Cancel on the prompt, from inside its modal loop.
+            ' Cancel on the prompt, or Yes and then Cancel on the save dialog of the unnamed project, from
+            ' inside their modal loops.
+            Dim answers As New Queue(Of Windows.Forms.DialogResult)(If(save, {Windows.Forms.DialogResult.Yes, Windows.Forms.DialogResult.Cancel}, {Windows.Forms.DialogResult.Cancel}))
+            Dim answered As New HashSet(Of Windows.Forms.Form)
             Dim t As New Windows.Forms.Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
                                    For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
-                                       If f IsNot form AndAlso f.Modal Then f.DialogResult = Windows.Forms.DialogResult.Cancel
+                                       If f IsNot form AndAlso f.Modal AndAlso answered.Add(f) AndAlso answers.Count > 0 Then f.DialogResult = answers.Dequeue()
                                    Next
                                End Sub
             t.Start()
             Try
                 form.Close()
+                Assert.Empty(answers)
                 Assert.False(form.IsDisposed)
                 Assert.Same(project, c.Project)
             Finally
                 t.Dispose()
                 modified.SetValue(c, False)
+                form.Close()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub ServerAddedWhileTheGridHasTheFocusGetsItsSubscription()
+            Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "UaClientAdd")
+            Dim c As New ClientInstance(IO.Path.Combine(dir, "c.log"), IO.Path.Combine(dir, "c.ini"), False)
+            Dim form = CType(GetType(ClientInstance).GetProperty("FormMain", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(c), Windows.Forms.Form)
+            Dim member = Function(name As String) form.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(form)
+            c.ShowForm()
+            Try
+                form.ActiveControl = CType(member("grdItems"), Windows.Forms.Control)
+                CType(member("msModificaAddServer"), Windows.Forms.ToolStripMenuItem).PerformClick()
+                Assert.Equal(1, c.Project.Sessions(0).Subscriptions.Count)
+            Finally
+                GetType(ClientInstance).GetProperty("Modificato").SetValue(c, False)
                 form.Close()
             End Try
         End Sub
@@ -207,6 +230,10 @@ Namespace UaClient
                 Dim tv = CType(b.GetType().GetProperty("tv", flags).GetValue(b), Windows.Forms.TreeView)
                 Dim manual = tv.Nodes(tv.Nodes.Count - 1)
                 tv.SelectedNode = manual
+                ' Escape on the manual connection's edit adds no host.
+                b.GetType().GetMethod("tv_DoubleClick", flags).Invoke(b, {tv, EventArgs.Empty})
+                b.GetType().GetMethod("tv_AfterLabelEdit", flags).Invoke(b, {tv, New Windows.Forms.NodeLabelEditEventArgs(manual, Nothing)})
+                Assert.Equal(0, manual.Nodes.Count)
                 b.GetType().GetMethod("tv_DoubleClick", flags).Invoke(b, {tv, EventArgs.Empty})
                 b.GetType().GetMethod("tv_AfterLabelEdit", flags).Invoke(b, {tv, New Windows.Forms.NodeLabelEditEventArgs(manual, "nohost.invalid")})
                 Dim host = manual.Nodes(0)

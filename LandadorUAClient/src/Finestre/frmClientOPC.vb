@@ -926,14 +926,19 @@ Friend Class frmClientOPC
         ElseIf (mClientInstance.Modificato) Then
             Me.Activate()
             ' OkCancel (1) Or AbortRetryIgnore (2) gives 3, the Yes/No/Cancel button set. Cancel
-            ' keeps the form open, Yes saves through the Save menu, and No continues without
-            ' saving.
+            ' keeps the form open, Yes saves through the Save menu (a save that was cancelled or
+            ' failed leaves the project modified and keeps the form open too), and No continues
+            ' without saving.
             Select Case MsgBox(Risorse.TestiComuni.ProgettoModificato, MsgBoxStyle.OkCancel Or MsgBoxStyle.AbortRetryIgnore Or MsgBoxStyle.Information, getTitle())
                 Case MsgBoxResult.Cancel
                     e.Cancel = True
                     Return
                 Case MsgBoxResult.Yes
                     msFileSalva.PerformClick()
+                    If mClientInstance.Modificato Then
+                        e.Cancel = True
+                        Return
+                    End If
             End Select
         End If
         chiudiProgetto()
@@ -1306,12 +1311,11 @@ Friend Class frmClientOPC
         Try
             Me.Cursor = Cursors.WaitCursor
             Dim ns As NodoSessione = aggiungiSessione(url, endpoint)
-            ' addSubscription acts on getSelectedNode. This is the session just selected by
-            ' aggiungiNodoSessione only while the tree, not the grid, is the active control.
-            addSubscription()
+            aggiungiSottoscrizione(ns, ns.Session.Subscriptions.GetValidName)
             mClientInstance.Modificato = True
             Return ns
         Catch ex As Exception
+            ShowError(ex)
         Finally
             Me.Cursor = Cursors.Default
         End Try
@@ -2116,6 +2120,7 @@ Friend Class frmClientOPC
     ''' </summary>
     Private Sub ctlBrowseNet_GetOPCServer(ByVal sender As Object, ByVal url As String, ByVal endpoint As EndpointDescription) Handles ctlBrowseNet.GetOPCServer
         Dim ns As NodoSessione = addSessionAndSubscription(url, endpoint)
+        If ns Is Nothing Then Exit Sub
         ' A server picked from the network starts stopped, and the project is marked modified.
         mnuSetStato(ns, False, True)
         ' For a secured endpoint, authentication switches to user name and the session properties

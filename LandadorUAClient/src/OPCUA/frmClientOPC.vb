@@ -467,8 +467,8 @@ Namespace OPCUA
                         FormMain.Close()
                     End If
                     ' In library mode the project is not disposed here, so the caller keeps
-                    ' ownership of it.
-                    If Not mIsLib Then
+                    ' ownership of it. The install constructor assigns no project.
+                    If Not mIsLib AndAlso mProject IsNot Nothing Then
                         mProject.Dispose()
                     End If
                     ' Settings are saved again, even if FormClosing has already saved them.

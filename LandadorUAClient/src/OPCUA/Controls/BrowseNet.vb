@@ -287,6 +287,8 @@ Namespace OPCUA.Controls
 
             ' Cambiamo l'etichetta del nodo con Connessione Manuale
             currentNode.Text = Risorse.TestiLoc.ConnManuale
+            ' Escape, or a confirmed edit with no host, adds no node.
+            If String.IsNullOrEmpty(myText) Then Return
 
             ' Creazione di un nodo temporaneo collegato alla connessione manuale
             Dim temp As New BrowserNode(myText, Icona.PC, Icona.PC)
