@@ -259,9 +259,27 @@ Namespace Gateway
         End Sub
 
         <Fact>
+        Public Sub MappingWindowShowsVariablesReachingPastTheAreasEnd()
+            mArea.Length = 3
+            Dim v = addVariable()
+            Dim past = addVariable()
+            Using f = mapping()
+                v.AddressBase1 = 3
+                v.DataType = ModbusSlaveDataType._DINT
+                past.AddressBase1 = 4
+                ' As the window refreshes after a change.
+                f.GetType().GetMethod("memoryAreaToFrm", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f, Nothing)
+                Assert.Same(v, f.grd.Rows(3).UserData)
+                f.Close()
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub VariablesGridSortsByTheClickedColumn()
             For Each n In {"B", "A", "C"}
-                addVariable().Name = n
+                Dim v = addVariable()
+                v.Name = n
+                v.AddressBase1 = CUShort(mArea.Variables.Count)
             Next
             mForm.TV.SelectedNode = mForm.TV.Nodes(0).Nodes(1)
             invoke("AggiornaGrids", True)

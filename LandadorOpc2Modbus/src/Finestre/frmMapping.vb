@@ -263,6 +263,8 @@ Partial Friend Class frmMapping
                 ' Earlier bit expansions push later addresses down, so the row is found by
                 ' searching on the address instead of computing it.
                 Dim index As Integer = getRowFromVar(var)
+                ' A variable that starts past the area's last register has no row to show it on.
+                If index >= .Rows.Count Then Continue For
 
                 ' The first bit variable on a register expands its single row into 16 rows, :00 to
                 ' :15. On all 16 rows, column 0 user data holds the register address and column 1
@@ -291,8 +293,9 @@ Partial Friend Class frmMapping
                     .Rows(index).UserData = var
                 Else
                     ' A variable that is not a bit covers NumElements consecutive rows, and each
-                    ' of those rows points to it through Rows.UserData.
-                    For i = 0 To (var.NumElements - 1)
+                    ' of those rows points to it through Rows.UserData. One that runs past the
+                    ' area's end fills the rows there are.
+                    For i = 0 To Math.Min(var.NumElements, .Rows.Count - index) - 1
                         cr = .GetCellRange(index + i, 1)
                         cr.Style = Me.mCsGrdGreen
                         .SetData(index + i, 1, opcItem)
@@ -335,8 +338,8 @@ Partial Friend Class frmMapping
         Dim i As Integer
         ' A row index is never below its address, since row i starts as address i and expansions
         ' only push rows down, so the search starts there. An expanded register is found at its
-        ' :00 row.
-        For i = var.AddressBase1 To Me.grd.Rows.Count
+        ' :00 row. An address that no row holds gives Rows.Count.
+        For i = var.AddressBase1 To Me.grd.Rows.Count - 1
             If CUShort(Me.grd.GetUserData(i, 0)) = var.AddressBase1 Then
                 Exit For
             End If
