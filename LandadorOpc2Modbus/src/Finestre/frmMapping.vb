@@ -1015,9 +1015,7 @@ Partial Friend Class frmMapping
         If OPC.UtilityOPC.VarEnumIsArray(type) OrElse type = VarEnum.VT_BSTR Then
             size = Me.mLandadorApplication.Progetto.DefaultArrayLength
             If item.Value Is Nothing = False AndAlso type = VarEnum.VT_BSTR Then
-                If type = VarEnum.VT_BSTR Then
-                    size = item.Value.ToString.Length
-                End If
+                size = item.Value.ToString.Length
                 If size = 0 Then
                     size = Me.mLandadorApplication.Progetto.DefaultArrayLength
                 End If
